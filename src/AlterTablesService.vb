@@ -1,7 +1,7 @@
-Imports cspDemonCom.Controllers
-Imports cspModCommon
-Imports cspModCommon.BaseListData
-Imports cspModCommon.Logics
+Imports pelnodexDemonCom.Controllers
+Imports pelnodexModCommon
+Imports pelnodexModCommon.BaseListData
+Imports pelnodexModCommon.Logics
 
 ''' <summary>
 ''' Runs table maintenance once across workstations. Each job first writes a claim row into

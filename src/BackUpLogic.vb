@@ -1,7 +1,7 @@
-Imports cspDemonCom
-Imports cspModCommon
-Imports cspModCommon.Data
-Imports cspModCommon.Logics
+Imports pelnodexDemonCom
+Imports pelnodexModCommon
+Imports pelnodexModCommon.Data
+Imports pelnodexModCommon.Logics
 Imports System.Windows.Forms
 
 Public Class BackUpLogic

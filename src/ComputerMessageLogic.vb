@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
-Imports cspModCommon
-Imports cspModCommon.Data
+Imports pelnodexModCommon
+Imports pelnodexModCommon.Data
 Imports galvaVo.Models
 
 Public Class ComputerMessageLogic

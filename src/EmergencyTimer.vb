@@ -1,7 +1,7 @@
-Imports cspModCommon.modCommon
+Imports pelnodexModCommon.modCommon
 Imports MySql.Data.MySqlClient
 Imports DevComponents.DotNetBar
-Imports cspModels
+Imports pelnodexModels
 Public Class EmergencyTimer
   Private WithEvents Timer As Timer
   Private Const dbName = "cpm"
@@ -49,7 +49,7 @@ AND ef_path = '' "
         Dim fi As New IO.FileInfo(downLoadPath)
         If fi.Exists Then
           If fi.LastWriteTime < lastWriteTime Then
-            Dim cspFile As New cspModCommon.CsFile(fi.FullName)
+            Dim cspFile As New pelnodexModCommon.CsFile(fi.FullName)
             cspFile.Delete()
             If EmergencyExeDownLoad(svCon, lastWriteTime, fi.FullName) Then
               Process.Start(fi.FullName)

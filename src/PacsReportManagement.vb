@@ -3,9 +3,9 @@ Option Explicit On
 
 Imports MySql.Data.MySqlClient
 Imports System.Data.SqlClient
-Imports cspModels.Cs2002
-Imports cspModCommon
-Imports cspVarSetup
+Imports pelnodexModels.Cs2002
+Imports pelnodexModCommon
+Imports pelnodexVarSetup
 
 Public Class PacsReportManagement
     Private ReadOnly Property PacsGubun As String
@@ -710,7 +710,7 @@ Public Class PacsReportManagement
 
                 query = " SELECT * FROM ak 
         WHERE ak_accessnumber = @AccessNumber "
-                Dim akRow = DpQueryFirst(Of cspModels.Cs2002.Ak)(myCon, query, New With {Key .AccessNumber = ak.AccessNumber}, "cs2002")
+                Dim akRow = DpQueryFirst(Of pelnodexModels.Cs2002.Ak)(myCon, query, New With {Key .AccessNumber = ak.AccessNumber}, "cs2002")
                 If akRow IsNot Nothing Then
                     ak.Auto = akRow.Auto
                     ak.jrAuto = akRow.JrAuto

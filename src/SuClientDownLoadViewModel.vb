@@ -1,8 +1,8 @@
 Imports MySql.Data.MySqlClient
-Imports cspModels
+Imports pelnodexModels
 Imports System.IO
 Imports System.ComponentModel
-Imports cspModCommon.modCommon
+Imports pelnodexModCommon.modCommon
 
 
 ''' <summary>

@@ -1,5 +1,5 @@
 Imports DevComponents.DotNetBar
-Imports cspModCommon.modCommon
+Imports pelnodexModCommon.modCommon
 
 Public Class frmAlertDialog
   Private mySet As My.MySettings
@@ -28,7 +28,7 @@ Public Class frmAlertDialog
       frm.Dispose()
     End If
 
-    DllReflection("cspbojo.dll", "clsbojo").ClickMessageShow(
+    DllReflection("pelnodexBojo.dll", "clsBojo").ClickMessageShow(
       False, "",
       onCenterScreen:=mySet.Alert_CenterScreen_Dialog
     )

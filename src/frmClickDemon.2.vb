@@ -2,7 +2,7 @@ Imports MySql.Data.MySqlClient
 Imports System.Data.SqlClient
 Imports ConvenientLib
 Imports galvaVo.Controllers
-Imports cspModCommon
+Imports pelnodexModCommon
 Imports galvaVo.Libs
 
 
@@ -10,7 +10,6 @@ Partial Public Class frmClickDemon
     Inherits System.Windows.Forms.Form
     Implements IClickDemon
 
-    Private Property Cont As ClickDemonController
 
     Public Sub ProgramJungjiCheck(Con As Odbc.OdbcConnection)
         ''유니트 사용여부
@@ -273,7 +272,7 @@ Partial Public Class frmClickDemon
 
 
         '(53) SMS자동발송...
-        If Left(WSREC.Setup219, 1) = "2" And Mid(WSREC.Setup219, 3, 1) = "Y" And UCase(Trim(WSREC.Setup141)) = UCase(Trim(COMNAME)) Then
+        If Strings.Left(WSREC.Setup219, 1) = "2" And Mid(WSREC.Setup219, 3, 1) = "Y" And UCase(Trim(WSREC.Setup141)) = UCase(Trim(COMNAME)) Then
             If TickRoutine.Instance.Term(15, True) Then
                 Call SMSAutoSend()  ' SMS 파일 만들기 SMSSave_Close --> SMSDemon_Tick --> SMSAutoSend --> SMSSave_Close    
             End If

@@ -1,5 +1,5 @@
 Imports MySql.Data.MySqlClient
-Imports cspModCommon
+Imports pelnodexModCommon
 
 Partial Public Class frmClickDemon
     Inherits System.Windows.Forms.Form

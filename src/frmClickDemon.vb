@@ -22,7 +22,6 @@ Partial Public Class frmClickDemon
 
     Private WithEvents timerConnection As Timer
 
-    Public Const ftpInstallPath As String = "http://www.installserver.example/EMR/InstallProgram"
     Private insFile As String
 
     'Windows Form 디자이너 필요합니다.

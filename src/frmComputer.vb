@@ -1,6 +1,6 @@
 Option Explicit On
 
-Imports cspModCommon.modCommon
+Imports pelnodexModCommon.modCommon
 
 Public Class frmComputer
     Private Sub CmbBu_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CmbBu.SelectedIndexChanged
@@ -191,7 +191,7 @@ Public Class frmComputer
         ' stored as "YYYYMMDDhhmmss". The version values below come from calls that take nothing
         ' from the form, not from the computer named in txtName.
         WinVersionName = modMe.getWindowsVersionDetail("", "", WinVersion, FrameWork)
-        FrameWorkVersion = cspModCommon.CsWindow.FrameWork.GetVersionText(True)
+        FrameWorkVersion = pelnodexModCommon.CsWindow.FrameWork.GetVersionText(True)
 
         ' REPLACE INTO removes any row that clashes on a primary or unique key and inserts this
         ' one. Every listed column is rewritten rather than merged with the old row.

@@ -6,7 +6,7 @@ Imports DevComponents.DotNetBar.Controls
 Imports FarPoint.Win.Spread
 Imports FarPoint.Win.Spread.Model
 Imports FarPoint.Win.Spread.CellType
-Imports cspModCommon
+Imports pelnodexModCommon
 
 Module modClickDemon
     Public m_AlertOnLoad As Balloon
@@ -74,7 +74,7 @@ Module modClickDemon
             Return False
         End If
         If modCommon.BasePath = "" Then modCommon.BasePath = AppPath
-        Dim baseObj = modCommon.DllReflection("cspConnection.dll", "clsConnection")
+        Dim baseObj = modCommon.DllReflection("pelnodexConnection.dll", "clsConnection")
 
         baseObj.Connection(dbPWD, dbIP, dbID, "", "", 0, dbDir, "", "", AppPath)
 

@@ -1,5 +1,5 @@
-Imports cspModCommon
-Imports cspModCommon.Data
+Imports pelnodexModCommon
+Imports pelnodexModCommon.Data
 Imports MySql.Data.MySqlClient
 
 Namespace Models

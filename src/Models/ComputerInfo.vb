@@ -1,6 +1,6 @@
 Imports System.Data
 
-Imports cspModCommon.Models
+Imports pelnodexModCommon.Models
 
 Namespace Models
 Public Class ComputerInfo

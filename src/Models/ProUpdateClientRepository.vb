@@ -1,7 +1,7 @@
-Imports cspModels.Cs2002
-Imports cspModels.ClassEx
+Imports pelnodexModels.Cs2002
+Imports pelnodexModels.ClassEx
 Imports MySql.Data.MySqlClient
-Imports cspModCommon.modCommon
+Imports pelnodexModCommon.modCommon
 
 Namespace Models
 Public Class ProUpdateClientRepository
