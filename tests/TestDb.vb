@@ -3,11 +3,12 @@ Imports System.Runtime.CompilerServices
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The tests' database: the MariaDB instance of their own that tests/run.sh starts (port 3307), with the databases built
+''' The tests' database: the MariaDB instance of their own that tests/run.sh starts, with the databases built
 ''' from the shipped schema, and the SuClient.ini that run.sh writes beside the program in the tests' folder.
 ''' </summary>
 Friend Module TestDb
-    Friend Const ConnectionString As String = "Server=127.0.0.1;Port=3307;Uid=app;Pwd=app;Database=cs2002;SslMode=None;AllowUserVariables=True;CharSet=utf8mb4"
+    Friend ReadOnly ConnectionString As String = "Server=127.0.0.1;Port=" & IniFile_Read(Application.StartupPath & "\SuClient.ini", "0002", "03") &
+        ";Uid=app;Pwd=app;Database=cs2002;SslMode=None;AllowUserVariables=True;CharSet=utf8mb4"
     Private opened As Boolean
 
     ''' <summary>Opens the program's own connection (modCommon.myCon) from SuClient.ini, as frmClickDemon_Load does.</summary>
