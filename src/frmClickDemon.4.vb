@@ -85,12 +85,11 @@ Partial Public Class frmClickDemon
 
         Dim fileName As String = Path.Combine(folderPath, installFileName)
 
-        Using client As New System.Net.WebClient
-            client.DownloadFile(fileUrl, fileName)
-        End Using
+        ' A failed download is logged by IxneNex_HTTPDownLoad and leaves no file, so nothing is run.
+        IxneNex_HTTPDownLoad(fileUrl, fileName)
 
         ' 다운로드 완료 후 파일 실행
-        InstallAndRun(exeFile)
+        If File.Exists(fileName) Then InstallAndRun(exeFile)
 
     End Sub
 
