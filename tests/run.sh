@@ -19,7 +19,8 @@ cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/* "$D/bin/"
 bash stubs/server/setup-db.sh "--socket=$S -uroot" $P "$D/bin"
 cd "$D/bin"
 set +e
-MONO_IOMAP=all xvfb-run -a mono xunit.console.exe galvaVo.Tests.dll -noappdomain -parallel none "$@" | tee "$D/result.txt"
+# User settings (My.Settings) of this run only: every run of xunit.console.exe would otherwise share one user.config.
+MONO_IOMAP=all XDG_DATA_HOME="$D/bin/userdata" xvfb-run -a mono xunit.console.exe galvaVo.Tests.dll -noappdomain -parallel none "$@" | tee "$D/result.txt"
 rc=${PIPESTATUS[0]}
 set -e
 sum=$(grep -Eo 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' "$D/result.txt" | tail -1 | grep -Eo '[0-9]+' | tr '\n' ' ')
