@@ -114,7 +114,7 @@ Public Class PacsReportManagement
     End Sub
 
 
-    Public Sub ItChk(ByVal Chart As String, ByVal BsCode As String)
+    Public Sub ItChk(ByVal Chart As String, ByRef BsCode As String)
         Dim SqlCmd As String = " SELECT   it_bscode  FROM   it  "
         SqlCmd &= "  WHERE   it_chart = '" & Chart & "'   "
         SqlCmd &= " ORDER BY  it_ibymd  DESC   "

@@ -378,6 +378,7 @@ Partial Public Class frmClickDemon
 
         If MSSQLConnection2(sqlCon, WSREC.Setup220, Trim(WSREC.Setup221), tmpSvr, tmpUser) = False Then
             sqlCon = Nothing
+            svCon.Close()
             Exit Sub
         End If
 

@@ -227,8 +227,7 @@ Partial Public Class frmClickDemon
                 Line = Mid(pHone, 8, 4)
             End If
             ' CInt drops leading zeros from the middle group. For example, "01001234567" becomes
-            ' "010-1234-567"'s neighbour "010-123-4567", while "01012345678" stays
-            ' "010-1234-5678".
+            ' "010-123-4567", while "01012345678" stays "010-1234-5678".
             pHone = Pre & "-" & CInt(Post) & "-" & Line
             Dec = Strings.Left(pHone, 3)
             ' Only the mobile prefixes 010, 011 and 016 to 019 are kept.

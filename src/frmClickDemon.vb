@@ -349,6 +349,11 @@ Retry1:
         sUser = "root"
         sPass = "<password>"
         sIp = "203.0.113.10"
+        ' SuClient.ini [Server] points at the vendor server; the values above stay where a key is empty.
+        If clientSetupRead("Server", "IP") <> "" Then sIp = clientSetupRead("Server", "IP")
+        If clientSetupRead("Server", "PORT") <> "" Then sPort = clientSetupRead("Server", "PORT")
+        If clientSetupRead("Server", "ID") <> "" Then sUser = clientSetupRead("Server", "ID")
+        If clientSetupRead("Server", "PWD") <> "" Then sPass = clientSetupRead("Server", "PWD")
         sConnectString = "SERVER=" & sIp & ";"
         sConnectString = sConnectString & "PORT=" & sPort & ";"
         sConnectString = sConnectString & "UID=" & sUser & ";"

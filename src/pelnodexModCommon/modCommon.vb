@@ -616,9 +616,9 @@ Namespace pelnodexModCommon
         ' The clinic database keeps resident numbers in plain text here: the HIRA crypto module that the encryption types
         ' name is a Windows DLL, not available, so these helpers leave values as they are.
 
-        ''' <summary>The SQL expression that reads a column; with alias, "column AS alias".</summary>
+        ''' <summary>The SQL expression that reads a column, ending in a space (callers append "as alias"); with alias, "column AS alias".</summary>
         Public Function Decryptsql(column As String, Optional [alias] As String = "") As String
-            Return If([alias] = "", column, column & " AS " & [alias])
+            Return If([alias] = "", column & " ", column & " AS " & [alias])
         End Function
 
         ''' <summary>The SQL literal of a value to compare with an encrypted column: the quoted, escaped value.</summary>
