@@ -85,9 +85,9 @@ Partial Public Class frmClickDemon
 
         Dim fileName As String = Path.Combine(folderPath, installFileName)
 
-        Using client As New System.Net.WebClient
-            client.DownloadFile(fileUrl, fileName)
-        End Using
+        ' A failed download is logged and ends the check, as in DrgIntfProgramCheck, so Load goes on.
+        IxneNex_HTTPDownLoad(fileUrl, fileName)
+        If Not File.Exists(fileName) Then Exit Sub
 
         ' 다운로드 완료 후 파일 실행
         InstallAndRun(exeFile)
