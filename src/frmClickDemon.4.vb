@@ -85,11 +85,12 @@ Partial Public Class frmClickDemon
 
         Dim fileName As String = Path.Combine(folderPath, installFileName)
 
-        ' A failed download is logged by IxneNex_HTTPDownLoad and leaves no file, so nothing is run.
+        ' A failed download is logged and ends the check, as in DrgIntfProgramCheck, so Load goes on.
         IxneNex_HTTPDownLoad(fileUrl, fileName)
+        If Not File.Exists(fileName) Then Exit Sub
 
         ' 다운로드 완료 후 파일 실행
-        If File.Exists(fileName) Then InstallAndRun(exeFile)
+        InstallAndRun(exeFile)
 
     End Sub
 
