@@ -19,7 +19,8 @@ cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/* "$D/bin/"
 bash stubs/server/setup-db.sh "--socket=$S -uroot" $P "$D/bin"
 cd "$D/bin"
 set +e
-MONO_IOMAP=all xvfb-run -a mono xunit.console.exe galvaVo.Tests.dll -noappdomain -parallel none "$@" | tee "$D/result.txt"
+# My.Settings (user scope) live under XDG_DATA_HOME under Mono: a folder of this instance, not shared with other runs.
+XDG_DATA_HOME="$D/home" MONO_IOMAP=all xvfb-run -a mono xunit.console.exe galvaVo.Tests.dll -noappdomain -parallel none "$@" | tee "$D/result.txt"
 rc=${PIPESTATUS[0]}
 set -e
 sum=$(grep -Eo 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' "$D/result.txt" | tail -1 | grep -Eo '[0-9]+' | tr '\n' ' ')
