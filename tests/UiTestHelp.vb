@@ -1,14 +1,10 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Helpers of the message and update tests: private members by reflection, the open windows, answers to modal message
+''' Helpers of the message and update tests (private members: FormDriver): the open windows, answers to modal message
 ''' boxes, and the stand-ins' log (stubs.log beside the program).
 ''' </summary>
 Friend Module UiTestHelp
-
-    Friend Function Invoke(obj As Object, name As String, ParamArray args() As Object) As Object
-        Return obj.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(obj, args)
-    End Function
 
     Friend Function OpenForms(name As String) As List(Of Form)
         Return Application.OpenForms.Cast(Of Form).Where(Function(f) f.Name = name).ToList()
