@@ -69,20 +69,16 @@ Namespace pelnodexModCommon
         ''' <summary>bl_myung of the row (gubun, code) on myCon, or Nothing when there is no such row.</summary>
         Friend Function ReadValue(gubun As String, code As String) As String
             Dim con = modCommon.myCon
-            SyncLock con
-                Dim previous = con.Database
-                Try
-                    If modCommon.WSREC.DBDir & "" <> "" Then con.ChangeDatabase(modCommon.WSREC.DBDir)
-                    Using cmd As New MySqlCommand("SELECT bl_myung FROM baselist WHERE bl_gubun = @gubun AND bl_code = @code LIMIT 1", con)
-                        cmd.Parameters.AddWithValue("@gubun", gubun)
-                        cmd.Parameters.AddWithValue("@code", code)
-                        Dim v = cmd.ExecuteScalar()
-                        Return If(v Is Nothing, Nothing, v & "")
-                    End Using
-                Finally
-                    If previous <> "" AndAlso con.Database <> previous Then con.ChangeDatabase(previous)
-                End Try
-            End SyncLock
+            Const sql = "SELECT bl_myung FROM baselist WHERE bl_gubun = @gubun AND bl_code = @code LIMIT 1"
+            Return modCommon.OnDb(con, modCommon.WSREC.DBDir & "", sql, Nothing, CStr(Nothing),
+                                  Function()
+                                      Using cmd As New MySqlCommand(sql, con)
+                                          cmd.Parameters.AddWithValue("@gubun", gubun)
+                                          cmd.Parameters.AddWithValue("@code", code)
+                                          Dim v = cmd.ExecuteScalar()
+                                          Return If(v Is Nothing, Nothing, v & "")
+                                      End Using
+                                  End Function)
         End Function
 
         ''' <summary>Stores one row back (on a connection of its own, as callers may run on another thread).</summary>

@@ -316,30 +316,45 @@ Namespace pelnodexModCommon
         End Sub
 
         ''' <summary>
-        ''' Rows of a query (several ;-separated statements allowed). dbName "" = the connection's database; otherwise the
-        ''' query runs in dbName and the connection goes back to its database after. On error: logged, empty table.
+        ''' Runs body on con (locked) switched to dbName, then switches back. With a name, an error is logged as
+        ''' "name: message : sql" and fallback returned; without one, it is thrown.
         ''' </summary>
-        Public Function My_SELECT(con As MySqlConnection, sql As String, Optional dbName As String = "") As DataTable
-            If con Is Nothing Then
-                ErrLog2("My_SELECT: no connection : " & sql, False)
-                Return New DataTable
-            End If
+        Friend Function OnDb(Of R)(con As DbConnection, dbName As String, sql As String, name As String, fallback As R, body As Func(Of R)) As R
             SyncLock con
                 Dim previous As String = Nothing
                 Try
                     previous = UseDb(con, dbName)
-                    Dim dt As New DataTable
-                    Using da As New MySqlDataAdapter(sql, con)
-                        da.Fill(dt)
-                    End Using
-                    Return dt
-                Catch ex As Exception
-                    ErrLog2("My_SELECT: " & ex.Message & " : " & sql, False)
-                    Return New DataTable
+                    Return body()
+                Catch ex As Exception When name IsNot Nothing
+                    ErrLog2(name & ": " & ex.Message & " : " & sql, False)
+                    Return fallback
                 Finally
                     BackDb(con, previous)
                 End Try
             End SyncLock
+        End Function
+
+        ''' <summary>The rows that the adapter fills on con (see My_SELECT).</summary>
+        Private Function FillTable(name As String, con As DbConnection, sql As String, dbName As String, adapter As Func(Of DbDataAdapter)) As DataTable
+            If con Is Nothing Then
+                ErrLog2(name & ": no connection : " & sql, False)
+                Return New DataTable
+            End If
+            Return OnDb(con, dbName, sql, name, New DataTable, Function()
+                                                                   Dim dt As New DataTable
+                                                                   Using da = adapter()
+                                                                       da.Fill(dt)
+                                                                   End Using
+                                                                   Return dt
+                                                               End Function)
+        End Function
+
+        ''' <summary>
+        ''' Rows of a query (several ;-separated statements allowed). dbName "" = the connection's database; otherwise the
+        ''' query runs in dbName and the connection goes back to its database after. On error: logged, empty table.
+        ''' </summary>
+        Public Function My_SELECT(con As MySqlConnection, sql As String, Optional dbName As String = "") As DataTable
+            Return FillTable("My_SELECT", con, sql, dbName, Function() New MySqlDataAdapter(sql, con))
         End Function
 
         ''' <summary>Runs statements (see My_SELECT for dbName); errors are logged and swallowed.</summary>
@@ -354,18 +369,12 @@ Namespace pelnodexModCommon
         ''' <summary>Runs statements with a command timeout in seconds (-1 = the default); throws on failure.</summary>
         Public Sub My_EXECUTE_TIMEOUT(con As MySqlConnection, sql As String, dbName As String, timeoutSeconds As Integer)
             If con Is Nothing Then Throw New InvalidOperationException("no connection")
-            SyncLock con
-                Dim previous As String = Nothing
-                Try
-                    previous = UseDb(con, dbName)
-                    Using cmd As New MySqlCommand(sql, con)
-                        If timeoutSeconds >= 0 Then cmd.CommandTimeout = timeoutSeconds
-                        cmd.ExecuteNonQuery()
-                    End Using
-                Finally
-                    BackDb(con, previous)
-                End Try
-            End SyncLock
+            OnDb(con, dbName, sql, Nothing, 0, Function()
+                                                  Using cmd As New MySqlCommand(sql, con)
+                                                      If timeoutSeconds >= 0 Then cmd.CommandTimeout = timeoutSeconds
+                                                      Return cmd.ExecuteNonQuery()
+                                                  End Using
+                                              End Function)
         End Sub
 
         ''' <summary>The rows of a query as a reader (read into memory first, so the connection is free again).</summary>
@@ -375,45 +384,21 @@ Namespace pelnodexModCommon
 
         ''' <summary>My_SELECT on an ODBC connection.</summary>
         Public Function ODBC_SELECT(con As OdbcConnection, sql As String, Optional dbName As String = "") As DataTable
-            If con Is Nothing Then
-                ErrLog2("ODBC_SELECT: no connection : " & sql, False)
-                Return New DataTable
-            End If
-            SyncLock con
-                Dim previous As String = Nothing
-                Try
-                    previous = UseDb(con, dbName)
-                    Dim dt As New DataTable
-                    Using da As New OdbcDataAdapter(sql, con)
-                        da.Fill(dt)
-                    End Using
-                    Return dt
-                Catch ex As Exception
-                    ErrLog2("ODBC_SELECT: " & ex.Message & " : " & sql, False)
-                    Return New DataTable
-                Finally
-                    BackDb(con, previous)
-                End Try
-            End SyncLock
+            Return FillTable("ODBC_SELECT", con, sql, dbName, Function() New OdbcDataAdapter(sql, con))
         End Function
 
         ''' <summary>First column of the first row as text ("" if none or on error); parameters @p0, @p1, ….</summary>
         Private Function QueryValue(con As MySqlConnection, sql As String, ParamArray args As Object()) As String
             If con Is Nothing Then Return ""
-            Try
-                SyncLock con
-                    Using cmd As New MySqlCommand(sql, con)
-                        For i = 0 To args.Length - 1
-                            cmd.Parameters.AddWithValue("@p" & i, args(i))
-                        Next
-                        Dim v = cmd.ExecuteScalar()
-                        Return If(v Is Nothing OrElse IsDBNull(v), "", v.ToString())
-                    End Using
-                End SyncLock
-            Catch ex As Exception
-                ErrLog2("QueryValue: " & ex.Message & " : " & sql, False)
-                Return ""
-            End Try
+            Return OnDb(con, "", sql, "QueryValue", "", Function()
+                                                          Using cmd As New MySqlCommand(sql, con)
+                                                              For i = 0 To args.Length - 1
+                                                                  cmd.Parameters.AddWithValue("@p" & i, args(i))
+                                                              Next
+                                                              Dim v = cmd.ExecuteScalar()
+                                                              Return If(v Is Nothing OrElse IsDBNull(v), "", v.ToString())
+                                                          End Using
+                                                      End Function)
         End Function
 #End Region
 
@@ -444,68 +429,24 @@ Namespace pelnodexModCommon
         ''' <summary>Rows mapped to T (@Name parameters from param's properties). On error: logged, empty list.</summary>
         Public Function DpQuery(Of T)(con As MySqlConnection, sql As String, Optional param As Object = Nothing, Optional dbName As String = "") As List(Of T)
             MapType(GetType(T))
-            SyncLock con
-                Dim previous As String = Nothing
-                Try
-                    previous = UseDb(con, dbName)
-                    Return SqlMapper.Query(Of T)(con, sql, DpParam(param)).ToList()
-                Catch ex As Exception
-                    ErrLog2("DpQuery: " & ex.Message & " : " & sql, False)
-                    Return New List(Of T)
-                Finally
-                    BackDb(con, previous)
-                End Try
-            End SyncLock
+            Return OnDb(con, dbName, sql, "DpQuery", New List(Of T), Function() SqlMapper.Query(Of T)(con, sql, DpParam(param)).ToList())
         End Function
 
         ''' <summary>The first row mapped to T, Nothing when there is none (or on error, logged).</summary>
         Public Function DpQueryFirst(Of T)(con As MySqlConnection, sql As String, Optional param As Object = Nothing, Optional dbName As String = "") As T
             MapType(GetType(T))
-            SyncLock con
-                Dim previous As String = Nothing
-                Try
-                    previous = UseDb(con, dbName)
-                    Return SqlMapper.QueryFirstOrDefault(Of T)(con, sql, DpParam(param))
-                Catch ex As Exception
-                    ErrLog2("DpQueryFirst: " & ex.Message & " : " & sql, False)
-                    Return Nothing
-                Finally
-                    BackDb(con, previous)
-                End Try
-            End SyncLock
+            Return OnDb(con, dbName, sql, "DpQueryFirst", CType(Nothing, T), Function() SqlMapper.QueryFirstOrDefault(Of T)(con, sql, DpParam(param)))
         End Function
 
         ''' <summary>The single row (or value) mapped to T; the default of T when there is none (or on error, logged).</summary>
         Public Function DpQuerySingle(Of T)(con As MySqlConnection, sql As String, Optional param As Object = Nothing, Optional dbName As String = "") As T
             MapType(GetType(T))
-            SyncLock con
-                Dim previous As String = Nothing
-                Try
-                    previous = UseDb(con, dbName)
-                    Return SqlMapper.QuerySingleOrDefault(Of T)(con, sql, DpParam(param))
-                Catch ex As Exception
-                    ErrLog2("DpQuerySingle: " & ex.Message & " : " & sql, False)
-                    Return Nothing
-                Finally
-                    BackDb(con, previous)
-                End Try
-            End SyncLock
+            Return OnDb(con, dbName, sql, "DpQuerySingle", CType(Nothing, T), Function() SqlMapper.QuerySingleOrDefault(Of T)(con, sql, DpParam(param)))
         End Function
 
         ''' <summary>Runs statements with @Name parameters; the number of rows affected (-1 on error, logged).</summary>
         Public Function DpExecute(con As MySqlConnection, sql As String, Optional param As Object = Nothing, Optional dbName As String = "") As Integer
-            SyncLock con
-                Dim previous As String = Nothing
-                Try
-                    previous = UseDb(con, dbName)
-                    Return SqlMapper.Execute(con, sql, DpParam(param))
-                Catch ex As Exception
-                    ErrLog2("DpExecute: " & ex.Message & " : " & sql, False)
-                    Return -1
-                Finally
-                    BackDb(con, previous)
-                End Try
-            End SyncLock
+            Return OnDb(con, dbName, sql, "DpExecute", -1, Function() SqlMapper.Execute(con, sql, DpParam(param)))
         End Function
 #End Region
 
