@@ -17,7 +17,7 @@ Public Class SmsTests
         Return Format(Today.AddDays(offset), "yyyyMMdd")
     End Function
 
-    ''' <summary>Empty queue, rules and patients; the visit table of this month in jinryo01; setup 137 off.</summary>
+    ''' <summary>Empty queue, rules and patients; the visit table of this month in jinryo01 (site 1 not Hanbang); setup 137 off.</summary>
     Private Shared Sub Clean()
         OpenProgramConnection()
         For Each t In {"smsautosend", "brsmslist", "wj", "yk", "endo", "it", "piinformation"}
@@ -25,6 +25,7 @@ Public Class SmsTests
         Next
         Exec("CREATE TABLE IF NOT EXISTS jinryo01.jr" & Left(Day(0), 6) & " LIKE cs2002.jr")
         Exec("DELETE FROM jinryo01.jr" & Left(Day(0), 6))
+        Exec("DELETE FROM setup WHERE su_kwamok = '01' AND su_no = '011'")
         SetSetup("137", "")
     End Sub
 
