@@ -21,15 +21,7 @@ Friend Module TestDb
     End Sub
 
     Friend Sub Exec(sql As String, ParamArray values() As Object)
-        Using con As New MySqlConnection(ConnectionString)
-            con.Open()
-            Using cmd As New MySqlCommand(sql, con)
-                For i = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Rows(sql, values)
     End Sub
 
     Friend Function Rows(sql As String, ParamArray values() As Object) As DataTable
