@@ -125,14 +125,13 @@ AND (
         End Function
 
         ''' <summary>
-        ''' Same rule for "la" tables. Only TABLE_NAME is selected, so the reader has no
-        ''' TABLE_SCHEMA column.
+        ''' Same rule for "la" tables.
         ''' </summary>
         Public Function GetLaTablesOfJiwon() As List(Of TablesModel)
 
             Dim Sql = "
 SELECT
-	TABLE_NAME
+	TABLE_SCHEMA, TABLE_NAME
 FROM
 	information_schema.tables
 WHERE
