@@ -171,6 +171,8 @@ Public Class AlterTablesTests
         Exec("CREATE TABLE ariatest (a INT) ENGINE = Aria")
         Exec("CREATE TABLE ariabig (" & String.Join(", ", Enumerable.Range(1, 1100).Select(Function(i) $"c{i} INT")) & ") ENGINE = Aria")
         SetBaseList("InnoDB사용", "InnoDB변환완료", "0")
+        Exec("DELETE FROM doctor")
+        Exec("INSERT INTO doctor (doctor_code, doctor_ymd, doctor_saup) VALUES ('D1', '20000101', '01')")
         Dim log = IO.Path.Combine(Application.StartupPath, "ErrLog.log")
         Dim logAt = If(IO.File.Exists(log), IO.File.ReadAllText(log).Length, 0)
 
