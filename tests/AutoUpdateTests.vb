@@ -195,11 +195,10 @@ Public Class AutoUpdateTests
             Assert.False(upd.btnTenMinUpdate.Enabled)
 
             upd.dtpUpdateTime.Value = Today.AddHours(8).AddMinutes(59)
-            Dim seen As List(Of String) = Nothing
-            Using AnswerDialog(DialogResult.OK, seen)
+            Using answer As New MessageBoxAnswer(DialogResult.OK)
                 upd.btnSetting.PerformClick()
+                Assert.Contains("시간은 09:00부터 18:00까지로 설정하세요.!!", answer.Texts.Single())
             End Using
-            Assert.Contains("시간은 09:00부터 18:00까지로 설정하세요.!!", seen.Single())
             Assert.False(SettingManager.SetUpdateTime)
             Assert.Same(upd, UpdateForm())
 

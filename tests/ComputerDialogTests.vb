@@ -107,12 +107,12 @@ Public Class ComputerDialogTests
         Assert.Equal("", form.txtName.Text)
 
         form.txtName.Text = "NEWPC"
-        Using answer As New MessageBoxAnswer("Cancel")
+        Using answer As New MessageBoxAnswer(DialogResult.Cancel)
             Invoke(form, "btnDelete_Click", form.btnDelete, EventArgs.Empty)
             Assert.Equal({"삭제하시겠습니까?"}, answer.Texts)
         End Using
         Assert.Equal("1", Value("SELECT COUNT(*) FROM computer WHERE computer_name = 'NEWPC'"))
-        Using answer As New MessageBoxAnswer("OK")
+        Using answer As New MessageBoxAnswer(DialogResult.OK)
             Invoke(form, "btnDelete_Click", form.btnDelete, EventArgs.Empty)
         End Using
         Assert.Equal("0", Value("SELECT COUNT(*) FROM computer WHERE computer_name = 'NEWPC'"))

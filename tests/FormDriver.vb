@@ -16,27 +16,26 @@ Friend Module FormDriver
 End Module
 
 ''' <summary>
-''' Answers the message boxes that the code under test shows (MessageBox.Show / MsgBox, modal): while it lives, a
-''' WinForms timer, which ticks inside the message box's modal loop, notes each box's text and clicks its button
-''' named Answer ("OK", "Cancel", …).
+''' Answers the message boxes that the code under test shows (Msg / MessageBox.Show / MsgBox, modal): while it lives, a
+''' WinForms timer, which ticks inside the message box's modal loop, notes each box's text and closes it with Answer.
 ''' </summary>
 Friend Class MessageBoxAnswer
     Implements IDisposable
 
     Private WithEvents timer As New Timer With {.Interval = 100}
     Friend ReadOnly Texts As New List(Of String)
-    Friend Property Answer As String
+    Friend Property Answer As DialogResult
 
-    Friend Sub New(Optional answer As String = "OK")
+    Friend Sub New(Optional answer As DialogResult = DialogResult.OK)
         Me.Answer = answer
         timer.Start()
     End Sub
 
     Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
+            If f.GetType().Name <> "MessageBoxForm" OrElse Not f.Visible OrElse f.DialogResult <> DialogResult.None Then Continue For
             Texts.Add(CStr(Field(f, "msgbox_text")))
-            f.Controls.OfType(Of Button)().First(Function(b) b.Text = Answer).PerformClick()
+            f.DialogResult = Answer
         Next
     End Sub
 

@@ -13,10 +13,6 @@ Public Class JobsTests
     Private Shared ReadOnly Ini As String = Dir & "\SuClient.ini"
 
 #Region " helpers "
-    Private Shared Function CallPrivate(obj As Object, name As String, ParamArray args() As Object) As Object
-        Return obj.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(obj, args)
-    End Function
-
     Private Shared form As frmClickDemon, cont As ClickDemonController
 
     ''' <summary>The daemon's form with its controller, as the start joins them (made once).</summary>
@@ -86,19 +82,6 @@ Public Class JobsTests
         Loop
     End Sub
 
-    ''' <summary>Answers the next message box with answer from a timer that ticks in its modal loop; its text goes to seen.</summary>
-    Private Shared Function Answer(result As DialogResult, seen As List(Of String)) As Timer
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
-                               If box Is Nothing Then Return
-                               t.Stop()
-                               seen.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box)))
-                               box.DialogResult = result
-                           End Sub
-        t.Start()
-        Return t
-    End Function
 #End Region
 
     <Fact>
@@ -153,14 +136,15 @@ Public Class JobsTests
         Dim mark = LogMark()
         Try
             For Each reply In {DialogResult.Yes, DialogResult.No}
-                Using Answer(reply, seen)
-                    CallPrivate(f, "백업설정ToolStripMenuItem_Click", f, EventArgs.Empty)
+                Using answer As New MessageBoxAnswer(reply)
+                    Invoke(f, "백업설정ToolStripMenuItem_Click", f, EventArgs.Empty)
+                    seen.AddRange(answer.Texts)
                 End Using
                 Logged(mark, "cspBackup.exe Main", seen.Count)
                 EndAll("cspbackup")
             Next
             SetBaseList("16", "1", "")
-            CallPrivate(f, "백업설정ToolStripMenuItem_Click", f, EventArgs.Empty)
+            Invoke(f, "백업설정ToolStripMenuItem_Click", f, EventArgs.Empty)
             Assert.Equal({"cspBackup.exe Main(""B"")", "cspBackup.exe Main()", "cspBackup.exe Main(""B"")"}, Logged(mark, "cspBackup.exe Main", 3))
             Assert.Equal({"신규백업설정으로 진행하시겠습니까?", "신규백업설정으로 진행하시겠습니까?"}, seen)
         Finally
@@ -248,12 +232,12 @@ Public Class JobsTests
         Try
             SetBaseList("실손보험청구", "CIcorpName", "")
             BaseListDataRead()
-            CallPrivate(f, "MediHomeServerChk") ' no claim company
+            Invoke(f, "MediHomeServerChk") ' no claim company
             SetBaseList("실손보험청구", "CIcorpName", "보험사")
             BaseListDataRead()
-            CallPrivate(f, "MediHomeServerChk")
+            Invoke(f, "MediHomeServerChk")
             Dim first = OneRunning("pelnodexMediHome")
-            CallPrivate(f, "MediHomeServerChk") ' it runs
+            Invoke(f, "MediHomeServerChk") ' it runs
             Threading.Thread.Sleep(3000)
             Assert.Equal(first, OneRunning("pelnodexMediHome"))
             Assert.Equal({"pelnodexMediHome.exe Main()"}, Logged(mark, "pelnodexMediHome.exe", 0, 0))
@@ -277,7 +261,7 @@ Public Class JobsTests
                        SetSetup("217", sampler)
                        SetSetup("064", hospital)
                        TickRoutine._instance = Nothing
-                       CallPrivate(f, "tmrDemon_Tick", f.tmrDemon, EventArgs.Empty)
+                       Invoke(f, "tmrDemon_Tick", f.tmrDemon, EventArgs.Empty)
                        f.tmrDemon.Enabled = False
                    End Sub
         Dim plugins = {"csp제증명.dll", "cspKicho.dll", "cspBohunDataSampling.dll", "cspConsultExport.dll", "cspHiraDUREngine.dll"}
@@ -358,14 +342,14 @@ Public Class JobsTests
             For Each badStart In {({"galvaVo.exe"}, "1"), ({"galvaVo.exe", "durstart"}, "5"), ({"galvaVo.exe", "durstart"}, "x")}
                 argsField.SetValue(f, badStart.Item1)
                 SetSetup("181", badStart.Item2)
-                CallPrivate(f, "HIRABROKERSetting", True)
+                Invoke(f, "HIRABROKERSetting", True)
             Next
             Assert.Equal(",,,,,", site067())
 
             argsField.SetValue(f, {"galvaVo.exe", "durstart"})
             SetSetup("181", "1")
             Dim mark = LogMark()
-            CallPrivate(f, "HIRABROKERSetting", False)
+            Invoke(f, "HIRABROKERSetting", False)
             Assert.Equal($"{comIP},10001,{comIP},10001,,", site067())
             Assert.Equal({"pelnodexSetupRead.dll clsSetupread.saupsetupRead"}, Logged(mark, "pelnodexSetupRead.dll", 0, 0).Select(Function(l) l.Split("("c)(0)))
             Assert.Equal({"1", comIP, "10001", "1", "5"}, {IniFile_Read(durIni, "Broker", "Broker"), IniFile_Read(durIni, "Broker", "BRO_Host1"), IniFile_Read(durIni, "Broker", "BRO_Port1"),
@@ -374,7 +358,7 @@ Public Class JobsTests
             Assert.Equal({COMNAME, "의원", "1", "1", "DUR BROKER 설정완료()", "2"}, status.Rows(0).ItemArray)
 
             SetSetup("179", "2") ' broker off
-            CallPrivate(f, "HIRABROKERSetting", True)
+            Invoke(f, "HIRABROKERSetting", True)
             Assert.Equal({"0", ""}, {IniFile_Read(durIni, "Broker", "Broker"), IniFile_Read(durIni, "Broker", "BRO_Host1")})
             Assert.Equal({"2", "", "0"}, Rows("SELECT cs_dursystem, cs_setting, cs_proxyserver FROM cpm.clientstatus").Rows(0).ItemArray)
         Finally
@@ -396,12 +380,12 @@ Public Class JobsTests
         GetType(frmClickDemon).GetField("insFile", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, Dir & "\InstallProgram\마약류투약조회설치(eClick)_64bit.exe")
         IniFile_Write(Ini, "설치프로그램", "03", "")
         Try
-            CallPrivate(f, "HIRACOMInstallCheck")
-            CallPrivate(f, "HIRABrokerInstallCheck", "11111111")
-            CallPrivate(f, "PDSModuleInstallCheck")
-            CallPrivate(f, "DrgIntfProgramCheck")
-            CallPrivate(f, "hiraCryptCheck")
-            CallPrivate(f, "JagukInstall")
+            Invoke(f, "HIRACOMInstallCheck")
+            Invoke(f, "HIRABrokerInstallCheck", "11111111")
+            Invoke(f, "PDSModuleInstallCheck")
+            Invoke(f, "DrgIntfProgramCheck")
+            Invoke(f, "hiraCryptCheck")
+            Invoke(f, "JagukInstall")
             ' No installer ran, so none is recorded as installed.
             Assert.Equal({"", "", ""}, {"03", "04", "07"}.Select(Function(k) IniFile_Read(Ini, "설치프로그램", k)))
         Finally

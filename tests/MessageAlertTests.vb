@@ -219,18 +219,17 @@ Public Class MessageAlertTests
         Dim btn = OpenForms("AlertDialog").Cast(Of AlertDialog).First().btnOK
         Dim rightUp = New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0)
 
-        Dim seen As List(Of String) = Nothing
-        Using AnswerDialog(DialogResult.No, seen)
+        Using answer As New MessageBoxAnswer(DialogResult.No)
             Invoke(btn, "OnMouseUp", rightUp)
+            Assert.Contains("메시지를 전체 확인 처리하시겠습니까?", answer.Texts.Single())
         End Using
-        Assert.Contains("메시지를 전체 확인 처리하시겠습니까?", seen.Single())
         Assert.Equal(2, OpenForms("AlertDialog").Count)
         Assert.Equal("Y Y" & COMNAME, AddOrderState(a))
 
-        Using AnswerDialog(DialogResult.Yes, seen)
+        Using answer As New MessageBoxAnswer(DialogResult.Yes)
             Invoke(btn, "OnMouseUp", rightUp)
+            Assert.Single(answer.Texts)
         End Using
-        Assert.Single(seen)
         Assert.Empty(OpenForms("AlertDialog"))
         Assert.Equal("N N" & COMNAME, AddOrderState(a))
         Assert.Equal("Y N" & COMNAME & "|YNURSE2", AddOrderState(b))

@@ -10,7 +10,7 @@ Public Class SmsTests
 
     Private Shared Function Run(name As String, ParamArray args() As Object) As Object
         If form Is Nothing Then form = New frmClickDemon()
-        Return GetType(frmClickDemon).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, args)
+        Return Invoke(form, name, args)
     End Function
 
     Private Shared Function Day(offset As Integer) As String

@@ -7,10 +7,6 @@ Imports System.Reflection
 Public Class SyncTests
     Private Const Kiho As String = "12345678"
 
-    Private Shared Function Invoke(obj As Object, name As String, ParamArray args() As Object) As Object
-        Return obj.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(obj, args)
-    End Function
-
     Private Shared ReadOnly Property Ini As String
         Get
             Return Application.StartupPath & "\SuClient.ini"

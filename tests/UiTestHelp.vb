@@ -1,8 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Helpers of the message and update tests (private members: FormDriver): the open windows, answers to modal message
-''' boxes, and the stand-ins' log (stubs.log beside the program).
+''' Helpers of the message and update tests (private members and message boxes: FormDriver): the open windows and the stand-ins' log (stubs.log beside the program).
 ''' </summary>
 Friend Module UiTestHelp
 
@@ -18,26 +17,6 @@ Friend Module UiTestHelp
             Next
         Next
     End Sub
-
-    ''' <summary>
-    ''' Answers the next modal dialog (a Msg call blocks in its own message loop) with result, from a WinForms timer that
-    ''' ticks inside that loop. The returned list receives the dialog's text; dispose the timer when done.
-    ''' </summary>
-    Friend Function AnswerDialog(result As DialogResult, ByRef seen As List(Of String)) As Timer
-        Dim texts As New List(Of String)
-        seen = texts
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
-                               If dlg Is Nothing Then Return
-                               t.Stop()
-                               texts.Add(String.Join(" ", dlg.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
-                                   Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(dlg))))
-                               dlg.DialogResult = result
-                           End Sub
-        t.Start()
-        Return t
-    End Function
 
     Private ReadOnly StubLogPath As String = Path.Combine(Application.StartupPath, "stubs.log")
 
