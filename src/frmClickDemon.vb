@@ -375,6 +375,8 @@ Retry1:
     End Function
 
     Private Sub 종료ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 종료ToolStripMenuItem.Click
+        NotifyIcon1.Visible = False
+        NotifyIcon1.Dispose()
         Application.Exit()
     End Sub
 

@@ -168,8 +168,13 @@ Public Class StartTests
         Invoke(form, "frmClickDemon_FormClosed", form, New FormClosedEventArgs(CloseReason.ApplicationExitCall))
         Assert.Equal({"Timer", "Timer", "MySqlConnection"}, disposed)
 
-        ' The tray menu 종료: the form is closed and the thread's message loop (the program's Application.Run) ends.
+        ' The tray menu 종료: the tray icon is hidden and disposed first (its finalizer would otherwise run after the display
+        ' is gone), the form is closed and the thread's message loop (the program's Application.Run) ends.
+        Dim trayIconDisposed = False
+        AddHandler form.NotifyIcon1.Disposed, Sub() trayIconDisposed = True
         Invoke(form, "종료ToolStripMenuItem_Click", form, EventArgs.Empty)
+        Assert.True(trayIconDisposed)
+        Assert.False(form.NotifyIcon1.Visible)
         Assert.True(form.IsDisposed)
         Dim fallback As New Timer With {.Interval = 5000}
         Dim loopEnded = True
