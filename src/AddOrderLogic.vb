@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports galvaVo.Models
 Imports pelnodexControls
 Imports pelnodexModCommon
@@ -194,9 +194,9 @@ Public Class AddOrderLogic
         End Sub
 
         ''' <summary>
-        ''' Sets this computer's entry to "N" using an exact-case name match, rewrites comData in
-        ''' place and returns True if no "Y" entry remains. Example: "YPC1|YPC2" with COMNAME "PC1"
-        ''' becomes "NPC1|YPC2" and returns False.
+        ''' Sets this computer's entry to "N", matching the name in any case as IsMessageExists does,
+        ''' rewrites comData in place and returns True if no "Y" entry remains. Example: "YPC1|YPC2"
+        ''' with COMNAME "PC1" becomes "NPC1|YPC2" and returns False.
         ''' </summary>
         Private Function TryGetComData(ByRef comData As String) As Boolean
             Dim adAllChecked = True
@@ -206,8 +206,8 @@ Public Class AddOrderLogic
             For i = 0 To UBound(atoms)
                 sAtoms.Add(atoms(i))
 
-                If Mid(sAtoms(i), 2) = COMNAME Then
-                    sAtoms(i) = "N" & COMNAME
+                If UCase(Mid(sAtoms(i), 2)) = UCase(COMNAME) Then
+                    sAtoms(i) = "N" & Mid(sAtoms(i), 2)
                 End If
                 If Left(sAtoms(i), 1) = "Y" Then
                     adAllChecked = False

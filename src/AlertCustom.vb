@@ -19,7 +19,7 @@ Public Class AlertCustom
         ' LastVersion as arguments.
         KillProgram()
         LabelX2.Text = "업데이트가 완료되면" & vbCrLf & "자동 종료 됩니다."
-        Process.Start(Application.StartupPath + "\cspupdate.exe", "U " + LastVersion)
+        Process.Start(Application.StartupPath + "\cspupdate.exe", "U " + LastVersion)?.Dispose()
         MsgClose = True
         Me.Close()
     End Sub

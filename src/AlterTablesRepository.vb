@@ -37,6 +37,7 @@ Public Class AlterTablesRepository
         Run("jr")
         Run("jy")
         Run("js")
+        Run("jn")
         Run("jc")
         Run("ji")
         Run("sy")

@@ -80,7 +80,7 @@ Public Class PacsReportManagement
             Else
                 If Trim(BR.DocName) <> "" Then
                     SqlCmd &= String.Format(" 
-        AND doctor_name = '{0}' ", chkJin)
+        AND doctor_name = '{0}' ", EscapeSql(BR.DocName))
                 Else
                     SqlCmd &= String.Format(" 
         AND doctor_code = '{0}' ", chkJin)
@@ -1799,10 +1799,9 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
 
             BR.YsCode = Trim(ChartTbl.Rows(0).Item("ch_yscode") & "")
             BR.Myung = SqlStr(Trim(ChartTbl.Rows(0).Item("ch_myung") & ""), 0)
+            ' 환자인적사항
+            injukSeek(PranGd.Chart, PranGd.Ymd, BR.Suname, BR.Jumin, BR.Post, BR.Juso, BR.Tel, PranGd.Nai, PranGd.Sex, PranGd.BirthDay)
             If saveChk Then
-                ' 환자인적사항
-                injukSeek(PranGd.Chart, PranGd.Ymd, BR.Suname, BR.Jumin, PranGd.Post, PranGd.Juso, PranGd.Tel, PranGd.Nai, PranGd.Sex, PranGd.BirthDay)
-
                 If Trim(PranGd.Weibgu) = "1" Then
                     ItChk(PranGd.Chart, PranGd.BsCode)
                 End If
@@ -1817,12 +1816,15 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                     SqlCmd = SqlCmd & vbCrLf & " gd_etc6, gd_etc7, gd_etc8, gd_etc9, gd_etc10 ) "
                     SqlCmd = SqlCmd & vbCrLf & " VALUES ( "
                     SqlCmd = SqlCmd & vbCrLf & " NULL, " & PranGd.jrAuto & ", '" & PranGd.Saup & "', '" & PranGd.Weibgu & "', '" & PranGd.Chart & "', '" & PranGd.Yuhyung & "', '" & PranGd.Jinchal & "', '" & PranGd.Ymd & "', '" & pandokTime & "', '" & "09" & "', '" & "09" & "', '" & "1" & "', "
-                    SqlCmd = SqlCmd & vbCrLf & " '" & Ymd & "', '" & pandokTime & "', '1', '" & EscapeSql(ProDate) & "', '" & pandokTime & "', '" & BR.Suname & "', '', '" & PranGd.BirthDay & "', '" & PranGd.Sex & "', '" & PranGd.Nai & "', '" & PranGd.BsCode & "', "
+                    SqlCmd = SqlCmd & vbCrLf & " '" & Ymd & "', '" & pandokTime & "', '1', '" & EscapeSql(ProDate) & "', '" & pandokTime & "', '" & EscapeSql(BR.Suname) & "', '', '" & PranGd.BirthDay & "', '" & PranGd.Sex & "', '" & PranGd.Nai & "', '" & PranGd.BsCode & "', "
                     SqlCmd = SqlCmd & vbCrLf & " '0', '0', '0', '0', '2', '', '0', '', '', '', '', '', '', '', '', '0', '', '', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', '', '', NULL, NULL, '', '', '', '', '', '', '' ) "
 
                     My_EXECUTE(myCon, SqlCmd, "")
                     GdExist(PranGd.Auto, PranGd.Saup, PranGd.Weibgu, PranGd.Chart, PranGd.Yuhyung, PranGd.Jinchal, PranGd.Ymd)
                 End If
+            Else
+                ' A later exam of the same visit takes the master record that the first one wrote.
+                GdExist(PranGd.Auto, PranGd.Saup, PranGd.Weibgu, PranGd.Chart, PranGd.Yuhyung, PranGd.Jinchal, PranGd.Ymd)
             End If
 
             '판독의 조회
@@ -1867,7 +1869,7 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                 SqlCmd = SqlCmd & vbCrLf & " VALUES ( "
                 SqlCmd = SqlCmd & vbCrLf & " NULL, " & PranGd.Auto & ", " & PranGd.jrAuto & ", " & Ak.jyAuto & ", '" & BR.Num & "', '" & PranGd.Saup & "', '" & PranGd.Weibgu & "', "
                 SqlCmd = SqlCmd & vbCrLf & " '" & PranGd.Chart & "', '" & PranGd.Yuhyung & "', '" & PranGd.Jinchal & "', '" & PranGd.Ymd & "', '" & "09" & "', '" & "09" & "', " & Ak.DupCount & ", '" & BR.YsCode & "', "
-                SqlCmd = SqlCmd & vbCrLf & " '" & BR.Myung & "', '" & BR.Suname & "', '', '" & BR.Tel & "', '" & BR.Post & "', '" & BR.Juso & "', "
+                SqlCmd = SqlCmd & vbCrLf & " '" & BR.Myung & "', '" & EscapeSql(BR.Suname) & "', '', '" & EscapeSql(BR.Tel) & "', '" & EscapeSql(BR.Post) & "', '" & EscapeSql(BR.Juso) & "', "
                 SqlCmd = SqlCmd & vbCrLf & " '" & BR.Result & "', '" & EscapeSql(Left$(sTime, 8)) & "', '" & EscapeSql(BR.PandokJinchal) & "', '" & EscapeSql(BR.Menheo) & "', '" & EscapeSql(BR.DocName) & "', ' ', "
                 SqlCmd = SqlCmd & vbCrLf & " '" & EscapeSql(ProDate) & "', '" & EscapeSql(Left$(sTime, 8)) & "', '" & EscapeSql(Mid(sTime, 9, 4)) & "', '', '', '0', DATE_FORMAT(now(),'%Y%m%d%H%i%s'), '', '', NULL, '' ) "
 

@@ -402,8 +402,8 @@ Partial Public Class frmClickDemon
                     ' The click flag is written before the center send is tried, so a failed
                     ' center send does not resend the smslist row.
                     My_EXECUTE(myCon, tmpSql2, "")
-                    ' A row's center send is tried only in the same pass where its click send
-                    ' succeeded.
+                    ' A row's center send is tried once its click send has succeeded, in this
+                    ' pass or an earlier one.
                     If SMSSend_Center(rRow, sqlCon) = True Then
                         tmpSql2 = "UPDATE brsmslist SET "
                         tmpSql2 = tmpSql2 & vbCrLf & " sms_center ='Y' "
@@ -482,7 +482,8 @@ Partial Public Class frmClickDemon
                     Return True
                 End With
             Else
-                Return False
+                ' Sent to the click server in an earlier pass: the click step is done.
+                Return True
             End If
         Catch ex As Exception
             Return False

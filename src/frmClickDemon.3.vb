@@ -13,7 +13,8 @@ Partial Public Class frmClickDemon
 GetFirst:
         If saR.Jogun1 = "06" Then
             IsFirst = True
-            sSql = " SELECT DISTINCT wj_chart, wj_suname, endo_ykymd AS ykymd, endo_yktime AS yktime, wj_hptel, yk_gubun, " & Decryptsql("wj_jumin") & "as wjjumin, wj_enctype FROM endo, wj "
+            ' The endo table has no reason column; an endoscopy reservation is reason 3 (내시경/초음파예약).
+            sSql = " SELECT DISTINCT wj_chart, wj_suname, endo_ykymd AS ykymd, endo_yktime AS yktime, wj_hptel, '3' AS yk_gubun, " & Decryptsql("wj_jumin") & "as wjjumin, wj_enctype FROM endo, wj "
             sSql += vbLf & " WHERE endo_chart = wj_chart "
             sSql += vbLf & " AND endo_ykymd = '" & MySqlHelper.EscapeString(Ymd & "") & "' "
         Else
@@ -92,7 +93,7 @@ GetFirst:
 
     Private Sub SeekOfTewon(ByVal saR As SMSAutoRecord, Ymd As String)
         Dim sSql As String
-        sSql = " SELECT wj_chart, wj_suname, wj_hptel, " & Decryptsql("wj_jumin") & ", wj_enctype FROM it, wj "
+        sSql = " SELECT wj_chart, wj_suname, wj_hptel, " & Decryptsql("wj_jumin", "wj_jumin") & ", wj_enctype FROM it, wj "
         sSql += vbLf & " WHERE it_chart = wj_chart "
         sSql += vbLf & " AND it_gubun = '2' "
         sSql += vbLf & " AND it_teymd = '" & MySqlHelper.EscapeString(Ymd & "") & "' "

@@ -122,8 +122,8 @@ Partial Public Class frmClickDemon
                 Threading.Thread.Sleep(3000) ' 폴링 간격 (3초)
                 Process.GetProcessById(targetProcess.Id)
             End While
-        Catch ex As ArgumentException
-
+        Catch ex As Exception When TypeOf ex Is ArgumentException OrElse targetProcess Is Nothing
+            ' The installer has exited, whether its window was seen or already gone.
             Process.Start(exeFile)
             PDSModuleStatusSend(True)
 

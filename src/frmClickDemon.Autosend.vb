@@ -144,7 +144,8 @@ Partial Public Class frmClickDemon
             Dim startTime As String = Format(Now, "HHmm")
             ' This is a window of two minutes either side of sendTime. For example, "0930" & "01"
             ' becomes 93001, formatted as "09:30:01", which gives "0928" to "0932". The
-            ' fixed-width HHmm strings compare correctly as text.
+            ' fixed-width HHmm strings compare correctly as text; a window across midnight, such
+            ' as "2359" giving "2357" to "0001", holds times after its start or before its end.
             Dim sendStart As String = Format(DateAdd("n", -2, Format(Val(saR.sendTime & "01"), "00:00:00")), "HHmm")
             Dim sendEnd As String = Format(DateAdd("n", +2, Format(Val(saR.sendTime & "01"), "00:00:00")), "HHmm")
             Dim termYmd As String
@@ -162,7 +163,8 @@ Partial Public Class frmClickDemon
                 End If
             End If
 
-            If (Trim(startTime) >= Trim(sendStart) And Trim(startTime) <= Trim(sendEnd)) Then
+            If (Trim(startTime) >= Trim(sendStart) And Trim(startTime) <= Trim(sendEnd)) Or
+               (Trim(sendStart) > Trim(sendEnd) And (Trim(startTime) >= Trim(sendStart) Or Trim(startTime) <= Trim(sendEnd))) Then
 
                 ' Only conditions 01, 02, 06 and 08 select patients. Other codes are read but send
                 ' nothing.
@@ -186,7 +188,7 @@ Partial Public Class frmClickDemon
     Private Sub SeekOfNewIn(saR As SMSAutoRecord, Ymd As String)
         Dim dT As DataTable
         Dim NewSel As String
-        NewSel = " SELECT wj_chart, wj_suname, wj_hptel, " & Decryptsql("wj_jumin", "") & ", wj_enctype FROM wj "
+        NewSel = " SELECT wj_chart, wj_suname, wj_hptel, " & Decryptsql("wj_jumin", "wj_jumin") & ", wj_enctype FROM wj "
         NewSel += vbLf & " WHERE wj_fymd = '" & Ymd & "' "
         NewSel += vbLf & " ORDER BY wj_chart "
         dT = My_SELECT(myCon, NewSel, "")
@@ -262,7 +264,7 @@ Partial Public Class frmClickDemon
         ' monthly table.
         On Error Resume Next
         ' DISTINCT keeps one row per patient even when several visit rows match the date.
-        NewSel = " SELECT DISTINCT wj_chart, wj_suname, wj_hptel, " & Decryptsql("wj_jumin", "") & ", wj_enctype FROM " & strDir & ", wj "
+        NewSel = " SELECT DISTINCT wj_chart, wj_suname, wj_hptel, " & Decryptsql("wj_jumin", "wj_jumin") & ", wj_enctype FROM " & strDir & ", wj "
         NewSel += vbLf & " WHERE jr_chart = wj_chart "
         NewSel += vbLf & " AND jr_weibgu = '2'"
         NewSel += vbLf & " AND jr_ymd = '" & Ymd & "' "

@@ -310,12 +310,13 @@ Retry1:
         tPath = Application.StartupPath
         tFile = "pelnodexVersionConversion.dll"
 
-        ' Every copy finishes before any conversion starts. Empty entries are skipped in both
-        ' loops.
+        ' The one DLL is moved in once, at the first non-empty entry, before any conversion
+        ' starts. Empty entries are skipped in both loops.
         For i = 0 To UBound(cList)
             If cList(i) <> "" Then
                 File.Copy(sPath & "\" & tFile, tPath & "\" & tFile, True)
                 File.Delete(sPath & "\" & tFile)
+                Exit For
             End If
         Next
 
@@ -574,6 +575,8 @@ Retry1:
                 If Ocon.State = ConnectionState.Open Then Ocon.Close()
                 Ocon = Nothing
 
+            Else
+                msCon.Close()
             End If
         End If
     End Sub

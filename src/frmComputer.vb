@@ -188,10 +188,19 @@ Public Class frmComputer
         '최종접속시간 설정
         cLastTime = Replace(Replace(Replace(lblLastTime.Text, "-", ""), ":", ""), " ", "")
         ' lblLastTime has had "-", ":" and spaces removed above, so "YYYY-MM-DD hh:mm:ss" is
-        ' stored as "YYYYMMDDhhmmss". The version values below come from calls that take nothing
-        ' from the form, not from the computer named in txtName.
-        WinVersionName = modMe.getWindowsVersionDetail("", "", WinVersion, FrameWork)
-        FrameWorkVersion = pelnodexModCommon.CsWindow.FrameWork.GetVersionText(True)
+        ' stored as "YYYYMMDDhhmmss". The version values are this computer's own only when
+        ' txtName names it; another computer's row keeps the versions it has stored.
+        If cName = COMNAME Then
+            WinVersionName = modMe.getWindowsVersionDetail("", "", WinVersion, FrameWork)
+            FrameWorkVersion = pelnodexModCommon.CsWindow.FrameWork.GetVersionText(True)
+        Else
+            Using cmd As New MySql.Data.MySqlClient.MySqlCommand("SELECT computer_winversion, computer_framework, computer_buildversion, computer_versionname FROM computer WHERE computer_name = @name", myCon)
+                cmd.Parameters.AddWithValue("@name", cName)
+                Using rd = cmd.ExecuteReader()
+                    If rd.Read() Then WinVersionName = rd(0) & "" : FrameWorkVersion = rd(1) & "" : WinVersion = rd(2) & "" : FrameWork = rd(3) & ""
+                End Using
+            End Using
+        End If
 
         ' REPLACE INTO removes any row that clashes on a primary or unique key and inserts this
         ' one. Every listed column is rewritten rather than merged with the old row.
@@ -202,9 +211,10 @@ Public Class frmComputer
         Strsql &= vbCrLf & " ( computer_name, computer_uname, computer_bigo, computer_ip, computer_port, computer_etc1, computer_etc2, computer_etc3, computer_winversion, computer_framework, computer_buildversion, computer_versionname, computer_excludingmessages ) "
         Strsql &= vbCrLf & " VALUES ( "
         ' computer_bigo is the two-character department code followed by up to three two-character
-        ' sub codes. For example, "11" & "03" & "05" & "" gives "110305". An empty sub code adds
-        ' nothing, so any later code moves left into its place when it is read back by position.
-        Strsql &= String.Format("{0} '{1}', '{2}', '{3}{4}{5}{6}', '{7}', '', '{8}', '{9}', '', '{10}', '{11}', '{12}', ", vbCrLf, SqlText(cName), SqlText(cUName), SqlText(cBu), SqlText(cSub(0)), SqlText(cSub(1)), SqlText(cSub(2)), SqlText(cIP), SqlText(cLastTime), SqlText(chkMACAddress), SqlText(WinVersionName), SqlText(FrameWorkVersion), SqlText(WinVersion))
+        ' sub codes. For example, "11" & "03" & "05" & "" gives "110305". The first two sub codes
+        ' are padded to two characters, so "11" & "" & "05" gives "11  05" and the later code
+        ' keeps its place when it is read back by position.
+        Strsql &= String.Format("{0} '{1}', '{2}', '{3}{4,-2}{5,-2}{6}', '{7}', '', '{8}', '{9}', '', '{10}', '{11}', '{12}', ", vbCrLf, SqlText(cName), SqlText(cUName), SqlText(cBu), SqlText(cSub(0)), SqlText(cSub(1)), SqlText(cSub(2)), SqlText(cIP), SqlText(cLastTime), SqlText(chkMACAddress), SqlText(WinVersionName), SqlText(FrameWorkVersion), SqlText(WinVersion))
         Strsql &= String.Format("{0} '{1}', '{2}' ) ", vbCrLf, SqlText(FrameWork), excludingMessages)
         My_EXECUTE(myCon, Strsql, "")
 

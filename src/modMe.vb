@@ -100,15 +100,15 @@ Module modMe
     Private Const PROCESS_ALL_ACCESS = &H1F0FFF
     Private Const ProcessID As Integer = 1234
 
-    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
-    Public Declare Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccessas As Long, ByVal bInheritHandle As Long, ByVal dwProcId As Long) As Long
-    Public Declare Function TerminateProcess Lib "kernel32" Alias "TerminateProcess" (ByVal hProcess As Long, ByVal uExitCode As Long) As Long
+    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Integer)
+    Public Declare Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccessas As Integer, ByVal bInheritHandle As Integer, ByVal dwProcId As Integer) As IntPtr
+    Public Declare Function TerminateProcess Lib "kernel32" Alias "TerminateProcess" (ByVal hProcess As IntPtr, ByVal uExitCode As Integer) As Integer
     Public Declare Function CreateToolhelp32Snapshot Lib "kernel32" (ByVal dwFlags As Long, ByVal th32ProcessID As Long) As Long
 
     Public Declare Function Process32First Lib "kernel32" (ByVal hSnapShot As Long, ByVal lppe As ProcessThread) As Long
     Public Declare Function Process32Next Lib "kernel32" (ByVal hSnapShot As Long, ByVal lppe As ProcessThread) As Long
 
-    Public Declare Function CloseHandle Lib "kernel32.dll" (ByVal Handle As Long) As Long
+    Public Declare Function CloseHandle Lib "kernel32.dll" (ByVal Handle As IntPtr) As Integer
 
     Private Declare Function CreateRemoteThread Lib "kernel32.dll" (ByVal hProcess As Long,
                                                                     ByRef lpThreadAttributes As String, ByVal dwStackSize As Long, ByRef lpStartAddress As Long,
@@ -219,9 +219,9 @@ Module modMe
         Dim tmpChar(), StrTmp As String
         Dim i As Integer
 
-        ' StrSize 0 means the whole string. A smaller value keeps only the first StrSize
-        ' characters.
-        If StrSize = 0 Then
+        ' StrSize 0, or more than the string's length, means the whole string. A smaller value
+        ' keeps only the first StrSize characters.
+        If StrSize = 0 Or StrSize > Len(Myung) Then
             StrSize = Len(Myung)
         End If
         ReDim tmpChar(StrSize)
@@ -284,7 +284,7 @@ Module modMe
         Dim StrTmp As String
         Dim tmpChar() As String
 
-        If StrSize = 0 Then
+        If StrSize = 0 Or StrSize > Len(Myung) Then
             StrSize = Len(Myung)
         End If
 
@@ -365,7 +365,7 @@ Module modMe
 
     End Function
     '=---------------------------------------------
-    Public Function msConLoad(ByVal tCon As SqlConnection, ByVal msIP As String, ByVal msDb As String, ByVal msID As String, ByVal msPass As String) As Boolean
+    Public Function msConLoad(ByRef tCon As SqlConnection, ByVal msIP As String, ByVal msDb As String, ByVal msID As String, ByVal msPass As String) As Boolean
 
         tCon = New SqlConnection
         Call pelnodexModCommon.modCommon.DllReflection("pelnodexConnection.dll", "clsConnection").MSSQLConnection(tCon, msIP, msDb, msID, msPass)
@@ -606,10 +606,10 @@ Module modMe
         Select Case logIndex
             Case 0
                 '' Sending
-                m1 = "Sending   : " & "[" & Format(Now, "yyyy-MM-dd hh:mm:ss") & "] = > " & nMessage
+                m1 = "Sending   : " & "[" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "] = > " & nMessage
             Case 1
                 '' Recieving
-                m1 = "Recieving : " & "[" & Format(Now, "yyyy-MM-dd hh:mm:ss") & "] = > " & nMessage
+                m1 = "Recieving : " & "[" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "] = > " & nMessage
         End Select
 
         ' rText is late-bound and must offer Text and SaveFile. The whole text is written out on

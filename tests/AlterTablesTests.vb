@@ -78,6 +78,7 @@ Public Class AlterTablesTests
         MonthTable("cs2002", "la", "la" & LastMonth, "la_ymd")
         MonthTable("jinryo01", "jr", "jr" & LastMonth, "jr_time")
         MonthTable("han01", "jy", "jy" & LastMonth, "jy_gschk")
+        MonthTable("jinryo01", "jn", "jn" & LastMonth, "jn_ymd")
 
         Using repo As New AlterTablesRepository
             repo.AlterAllTables()
@@ -88,6 +89,7 @@ Public Class AlterTablesTests
         Assert.True(HasColumn("cs2002", "la" & LastMonth, "la_ymd"))
         Assert.True(HasColumn("jinryo01", "jr" & LastMonth, "jr_time"))
         Assert.True(HasColumn("han01", "jy" & LastMonth, "jy_gschk"))
+        Assert.True(HasColumn("jinryo01", "jn" & LastMonth, "jn_ymd"))
     End Sub
 
     <Fact>

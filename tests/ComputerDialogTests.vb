@@ -97,14 +97,25 @@ Public Class ComputerDialogTests
         form.chkIsMessages.Checked = True
         Invoke(form, "btnSave_Click", form.btnSave, EventArgs.Empty)
 
-        Dim build = "", framework = ""
-        Dim winVersion = modMe.getWindowsVersionDetail("", "", build, framework)
+        ' Another computer's versions are not this computer's: a new row has none.
         Dim row = Rows("SELECT * FROM computer WHERE computer_name = 'NEWPC'").Rows(0)
-        Assert.Equal({"병동1", "110203", "10.1.1.7", "", winVersion, CsWindow.FrameWork.GetVersionText(True), build, framework, "1"},
+        Assert.Equal({"병동1", "110203", "10.1.1.7", "", "", "", "", "", "1"},
                      {row("computer_uname"), row("computer_bigo"), row("computer_ip"), row("computer_etc2"), row("computer_winversion"),
                       row("computer_framework"), row("computer_buildversion"), row("computer_versionname"), row("computer_excludingmessages")})
         Assert.Equal(3, form.Spr.Sheets(0).RowCount)
         Assert.Equal("", form.txtName.Text)
+
+        ' Saving another computer keeps the versions it stored; saving this computer writes its own.
+        For Each name In {"otherpc", ThisPC}
+            form.txtName.Text = name
+            Invoke(form, "btnSave_Click", form.btnSave, EventArgs.Empty)
+        Next
+        Assert.Equal("7", Value("SELECT computer_winversion FROM computer WHERE computer_name = 'OTHERPC'"))
+        Dim build = "", framework = ""
+        Dim winVersion = modMe.getWindowsVersionDetail("", "", build, framework)
+        row = Rows("SELECT * FROM computer WHERE computer_name = @p0", ThisPC).Rows(0)
+        Assert.Equal({winVersion, CsWindow.FrameWork.GetVersionText(True), build, framework},
+                     {row("computer_winversion"), row("computer_framework"), row("computer_buildversion"), row("computer_versionname")})
 
         form.txtName.Text = "NEWPC"
         Using answer As New MessageBoxAnswer(DialogResult.Cancel)

@@ -388,6 +388,15 @@ Public Class JobsTests
             Invoke(f, "JagukInstall")
             ' No installer ran, so none is recorded as installed.
             Assert.Equal({"", "", ""}, {"03", "04", "07"}.Select(Function(k) IniFile_Read(Ini, "설치프로그램", k)))
+
+            ' Once the drug-report proxy's installer has run and its window is gone, the proxy starts.
+            GetType(frmClickDemon).GetField("insFile", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, Path.Combine(Dir, "pelnodexUpdate.exe"))
+            Dim mark = LogMark()
+            Try
+                Invoke(f, "InstallAndRun", Path.Combine(Dir, "pelnodexKHealth.exe"))
+            Catch ' The status send that follows asks WMI whether the proxy runs: Windows only.
+            End Try
+            Assert.Equal({"pelnodexKHealth.exe Main()"}, Logged(mark, "pelnodexKHealth.exe", 1))
         Finally
             Exec("DELETE FROM baselist WHERE bl_gubun = 'PDS'")
             BaseListDataRead()

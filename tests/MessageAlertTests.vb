@@ -141,7 +141,7 @@ Public Class MessageAlertTests
         Prepare()
         SetDepartment("01")
         Dim shared1 = AddOrder("01", "홍길동", "Y" & COMNAME & "|YNURSE2")
-        Dim mine = AddOrder("01", "김철수", "NNURSE2|Y" & COMNAME)
+        Dim mine = AddOrder("01", "김철수", "NNURSE2|Y" & COMNAME.ToLower())
         AddOrder("03", "이영희", "Y" & COMNAME)
         Dim service As New ClickDemonService
 
@@ -158,7 +158,7 @@ Public Class MessageAlertTests
         Next
         Assert.Empty(OpenForms("AlertDialog"))
         Assert.Equal("Y N" & COMNAME & "|YNURSE2", AddOrderState(shared1))
-        Assert.Equal("N NNURSE2|N" & COMNAME, AddOrderState(mine))
+        Assert.Equal("N NNURSE2|N" & COMNAME.ToLower(), AddOrderState(mine))
         service.ShowAlertAddOrder()
         Assert.Empty(OpenForms("AlertDialog"))
     End Sub

@@ -28,7 +28,7 @@ Public Class PacsReportTests
     End Sub
 
     Private Shared Function Report(chart As String) As String
-        Return Value("SELECT CONCAT_WS('|', bre_num, bre_result, bre_pandokjinchal, bre_docname, bre_meonheo, bre_etc1) FROM breport WHERE bre_chart = @p0", chart)
+        Return Value("SELECT CONCAT_WS('|', bre_num, bre_result, bre_pandokjinchal, bre_docname, bre_meonheo, bre_etc1) FROM breport WHERE bre_chart = @p0 ORDER BY bre_auto", chart)
     End Function
 
     Private Shared Function ChartRow(chart As String) As String
@@ -39,8 +39,12 @@ Public Class PacsReportTests
     Public Sub HealthHubReadingIsWrittenIntoTheChartByTheDaemonsJob()
         Clean("M")
         SetBaseList("Pacs", "Pacs", COMNAME)
+        ' The patient's name has an apostrophe; a second exam of the same visit is read in the same run.
+        Exec("INSERT INTO wj (wj_chart, wj_suname, wj_jumin, wj_tel, wj_post, wj_juso) VALUES ('C1', 'O''Neil', '8001011234567', '02-555-1234', '06236', '서울 강남구')")
         Order("HH1", "C1", 71, "흉부 X-ray")
-        Exec("INSERT INTO order_table (accession_number, report, approve_date, approve_time, status) VALUES ('HH1', '폐야 깨끗함', '20240106', '093000', 'AP')")
+        Order("HH2", "C1", 72, "흉부 CT")
+        Exec("INSERT INTO order_table (accession_number, report, approve_date, approve_time, status) VALUES ('HH1', '폐야 깨끗함', '20240106', '093000', 'AP'), " &
+             "('HH2', '이상 없음', '20240106', '094000', 'AP')")
         BaseListData.KHealth.사용여부 = True
         Try
             Dim service As New Controllers.ClickDemonService
@@ -54,6 +58,10 @@ Public Class PacsReportTests
         Assert.Equal("2024010001|1", ChartRow("C1"))
         Assert.Equal(Format(Today, "yyyyMMdd") & " 093000 20240106 M 1 500 09",
                      Value("SELECT CONCAT_WS(' ', gd_jupymd, gd_time, gd_cymd, gd_sex, COUNT(*), gd_jrauto, gd_gubun) FROM gd09 WHERE gd_chart = 'C1'"))
+        ' Both exams' reports hang on the one master record and carry the patient's name, phone, postcode and address.
+        Assert.Equal("71 1 O'Neil 02-555-1234 06236 서울 강남구|72 1 O'Neil 02-555-1234 06236 서울 강남구",
+                     Value("SELECT GROUP_CONCAT(CONCAT_WS(' ', bre_jyauto, bre_gdauto = (SELECT gd_auto FROM gd09), bre_suname, bre_tel, bre_post, bre_juso) " &
+                           "ORDER BY bre_jyauto SEPARATOR '|') FROM breport"))
         Assert.Equal("FN", Value("SELECT status FROM order_table"))
         Assert.Equal("12345678 C1 HH1 김처방 20240106 093000 final",
                      Value("SELECT CONCAT_WS(' ', kh_organizationid, kh_patientid, kh_accessionnumber, kh_reportdoctor, kh_reportdate, kh_reporttime, kh_reportstatus) FROM khealthreport"))
@@ -75,12 +83,13 @@ Public Class PacsReportTests
         Assert.Equal("1 1 NULL", Value("SELECT GROUP_CONCAT(IFNULL(readflag, 'NULL') ORDER BY oID SEPARATOR ' ') FROM pacs_report"))
         Assert.Equal("1", Value("SELECT COUNT(*) FROM breport"))
 
-        ' 6: the PACSPLUS table kept locally, the reading doctor found by code; an inpatient's ward goes into gd09.
+        ' 6: the PACSPLUS table kept locally, the reading doctor found by name as its ID is not a two-digit code; an
+        ' inpatient's ward goes into gd09.
         Clean("6")
         Order("R1", "C3", 73, "뇌 CT", "1")
         Exec("INSERT INTO it (it_chart, it_ibymd, it_bscode) VALUES ('C3', '20240101', '0305')")
-        Exec("INSERT INTO resresulttab (AccessNumber, patientid, RESSTATUS, Opinion1, Orderdate, studydate, PhysicianID, ReadingDate) VALUES " &
-             "('R1', 'C3', 'N', '출혈 없음', '20240105', '20240105', '22', '20240108101500'), ('UNKNOWN', 'C9', 'N', '?', '', '', '22', '')")
+        Exec("INSERT INTO resresulttab (AccessNumber, patientid, RESSTATUS, Opinion1, Orderdate, studydate, PhysicianID, PhysicianName, ReadingDate) VALUES " &
+             "('R1', 'C3', 'N', '출혈 없음', '20240105', '20240105', 'D22', '박판독', '20240108101500'), ('UNKNOWN', 'C9', 'N', '?', '', '', '22', '', '')")
         run.Run()
         Assert.Equal("2024010001|【 뇌 CT 】" & vbCrLf & vbCrLf & "출혈 없음|22|박판독|22222|20240105", Report("C3"))
         Assert.Equal("2024010001|1", ChartRow("C3"))

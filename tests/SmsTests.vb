@@ -63,7 +63,7 @@ Public Class SmsTests
         Patient("S3", "박세찌", "01098765432")                      ' reserved for tomorrow: 06
         Exec("INSERT INTO yk (yk_chart, yk_ykymd, yk_yktime, yk_gubun, yk_sayugubun) VALUES ('S3', @p0, '1030', '1', '1')", Day(1))
         Patient("S6", "강여섯", "010-3333-4444")                    ' endoscopy tomorrow: 06 with 06
-        Exec("INSERT INTO endo (endo_chart, endo_ykymd, endo_yktime, yk_gubun) VALUES ('S6', @p0, '0800', '3')", Day(1))
+        Exec("INSERT INTO endo (endo_chart, endo_ykymd, endo_yktime) VALUES ('S6', @p0, '0800')", Day(1))
         Patient("S7", "윤일곱", "010-7777-8888")                    ' reserved for surgery: not reason 1
         Exec("INSERT INTO yk (yk_chart, yk_ykymd, yk_yktime, yk_gubun, yk_sayugubun) VALUES ('S7', @p0, '1100', '2', '2')", Day(1))
         Patient("S4", "최네찌", "016-555-1234")                     ' discharged yesterday: 08
@@ -119,6 +119,9 @@ Public Class SmsTests
         ' The Korean character that would cross byte 80 starts the next part.
         Assert.Equal(79, ks.GetByteCount(parts(0)("sms_msg") & ""))
         Assert.Equal(saR.Msg.Replace("[NAME]", "홍길동"), String.Concat(parts.Select(Function(r) r("sms_msg") & "")))
+
+        ' The texts' cleaners cut at a size; a size past the end keeps the whole text.
+        Assert.Equal({"O`N", "O`Neil", "O\'Neil"}, {modMe.GetStr("O'Neil", 3), modMe.GetStr("O'Neil", 10), modMe.SqlStr("O'Neil", 10)})
     End Sub
 
     <Fact>
@@ -154,9 +157,9 @@ Public Class SmsTests
                            "sms_hptel, sms_dup, sms_msg, sms_sender, sms_sendtel, sms_sendymd) FROM cpm.smslist"))
         Assert.Matches("^\d{14}$", Value("SELECT sms_regymd FROM cpm.smslist"))
 
-        ' A row already sent to the click server is not sent again.
+        ' A row already sent to the click server is not sent again, but its click step counts as done, so its center send is retried.
         row("sms_click") = "Y"
-        Assert.False(CBool(Run("SMSSend_Click", row, args(0))))
+        Assert.True(CBool(Run("SMSSend_Click", row, args(0))))
         Assert.Equal("1", Value("SELECT COUNT(*) FROM cpm.smslist"))
         CType(args(0), MySqlConnection).Close()
     End Sub

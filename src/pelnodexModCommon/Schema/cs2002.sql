@@ -140,12 +140,11 @@ CREATE TABLE IF NOT EXISTS `yk` (
   `yk_sayugubun` VARCHAR(2) NOT NULL DEFAULT ''
 ) DEFAULT CHARSET=utf8mb4;
 
--- Endoscopy reservations (the SMS query reads yk_gubun from this table too).
+-- Endoscopy reservations.
 CREATE TABLE IF NOT EXISTS `endo` (
   `endo_chart` VARCHAR(20) NOT NULL DEFAULT '',
   `endo_ykymd` VARCHAR(10) NOT NULL DEFAULT '',
-  `endo_yktime` VARCHAR(8) NOT NULL DEFAULT '',
-  `yk_gubun` VARCHAR(10) NOT NULL DEFAULT ''
+  `endo_yktime` VARCHAR(8) NOT NULL DEFAULT ''
 ) DEFAULT CHARSET=utf8mb4;
 
 -- Admissions.

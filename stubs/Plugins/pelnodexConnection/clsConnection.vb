@@ -36,6 +36,8 @@ Public Class clsConnection
             tCon.Open()
             Return True
         Catch ex As Exception
+            ' The caller (modMe.msConLoad) reads a connection left as Nothing as the failure.
+            tCon = Nothing
             Return False
         End Try
     End Function
