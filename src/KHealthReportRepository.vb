@@ -21,6 +21,8 @@ Public Class KHealthReportRepository
         Dim sql = "
 REPLACE INTO khealthreport (kh_organizationid, kh_patientid, kh_accessionnumber, kh_reportdoctor, kh_reportdate, kh_reporttime, kh_reportstatus, kh_conclusion)
 VALUES (@OrganizationId, @PatientId, @AccessionNumber, @ReportDoctor, @ReportDate, @ReportTime, @ReportStatus, @Conclusion)"
+        ' PacsSave hands the conclusion escaped for a quoted SQL literal (SqlStr); the parameter takes the text itself.
+        model.Conclusion = Text.RegularExpressions.Regex.Replace(model.Conclusion, "\\(.)", "$1", Text.RegularExpressions.RegexOptions.Singleline)
         modCommon.DpExecute(myCon, sql, model, WSREC.DBDir)
     End Sub
 End Class

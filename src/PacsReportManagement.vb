@@ -700,7 +700,7 @@ Public Class PacsReportManagement
                 BR.Result = GetStr(BR.Result, 0)
 
                 '판독자(코드 또는 이름)
-                BR.PandokJinchal = dr.DoctorName
+                If IsNumeric(dr.DoctorName) Then BR.PandokJinchal = dr.DoctorName Else BR.DocName = dr.DoctorName
 
                 Dim updateDate = dr.UpdateDate
                 If Not String.IsNullOrEmpty(updateDate) Then

@@ -114,7 +114,7 @@ Partial Public Class frmClickDemon
             strQuery = strQuery & vbCrLf & " ( computer_name, computer_uname, computer_bigo, computer_ip, computer_port, computer_etc1, computer_etc2, computer_etc3, computer_winversion, computer_framework, computer_buildversion, "
             strQuery = strQuery & " computer_versionname ) "
             strQuery = strQuery & vbCrLf & " VALUES ( "
-            strQuery = strQuery & vbCrLf & " '" & COMNAME & "', '', '99', '" & comIP & "', '', '', '" & vMAC & "', '', '" & vversion & "', '" & vFrame & "', '" & realV1 & "', '" & realV2 & "' ) "
+            strQuery = strQuery & vbCrLf & " '" & COMNAME & "', '', '99', '" & comIP & "', '', DATE_FORMAT(now(), '%Y-%m-%d %H:%i:%s'), '" & vMAC & "', '', '" & vversion & "', '" & vFrame & "', '" & realV1 & "', '" & realV2 & "' ) "
 
             My_EXECUTE(myCon, strQuery, "")
         Else
@@ -169,7 +169,7 @@ Partial Public Class frmClickDemon
         tmrDemon.Enabled = False
 
         'DB 연결 여부 확인
-        If myCon.State <> 1 Then dbLoad(Application.StartupPath, myCon, True)
+        If myCon.State <> 1 Then dbLoad(Application.StartupPath & "\", myCon, True)
         ' A State of 1 is ConnectionState.Open. If the reload failed, the pass ends here, so
         ' AddTick is not called for it.
         If myCon.State <> 1 Then

@@ -230,7 +230,7 @@ GetFirst:
             sSql = " INSERT INTO brsmslist ( sms_auto, sms_saup, sms_num, sms_jogun, sms_jogun1, sms_sendymd, sms_reserve, sms_chart, sms_name, "
             sSql += vbCrLf & " sms_hptel, sms_dup, sms_msg, sms_regymd, sms_sender, sms_sendtel , sms_click, sms_Center, sms_etc1, sms_etc2 ) "
             sSql += vbCrLf & " VALUES ( NULL, '" & MySqlHelper.EscapeString(saR.Saup & "") & "', " & imax & ", '" & GetStr(saR.Jogun, 0) & "', '" & GetStr(saR.Jogun1, 0) & "', '" & tRegYmd & "', '1', "
-            sSql += vbCrLf & " '" & MySqlHelper.EscapeString(Chart & "") & "', '" & GetStr(Suname, 0) & "', '" & GetStr(HpPhone, 0) & "', " & l & ", '" & tClickNum & "', '" & tRegYmd & "', '" & GetStr(saR.sender, 0) & "', "
+            sSql += vbCrLf & " '" & MySqlHelper.EscapeString(Chart & "") & "', '" & GetStr(Suname, 0) & "', '" & GetStr(HpPhone, 0) & "', " & l & ", '" & MySqlHelper.EscapeString(tClickNum) & "', '" & tRegYmd & "', '" & GetStr(saR.sender, 0) & "', "
             sSql += vbCrLf & " '" & GetStr(saR.sendTel, 0) & "', 'N', 'N', '" & "1" & "', '" & MySqlHelper.EscapeString(Ymd & "") & "' ) "
             Call My_EXECUTE(myCon, sSql)
         Next

@@ -90,7 +90,7 @@ Partial Public Class frmClickDemon
         If Not File.Exists(fileName) Then Exit Sub
 
         ' 다운로드 완료 후 파일 실행
-        InstallAndRun(exeFile)
+        PDSNimsProxyInstall(exeFile)
 
     End Sub
 

@@ -42,7 +42,7 @@ Public Class PacsReportTests
         ' The patient's name has an apostrophe; a second exam of the same visit is read in the same run.
         Exec("INSERT INTO wj (wj_chart, wj_suname, wj_jumin, wj_tel, wj_post, wj_juso) VALUES ('C1', 'O''Neil', '8001011234567', '02-555-1234', '06236', '서울 강남구')")
         Order("HH1", "C1", 71, "흉부 X-ray")
-        Order("HH2", "C1", 72, "흉부 CT")
+        Order("HH2", "C1", 72, "PNS Water's view")
         Exec("INSERT INTO order_table (accession_number, report, approve_date, approve_time, status) VALUES ('HH1', '폐야 깨끗함', '20240106', '093000', 'AP'), " &
              "('HH2', '이상 없음', '20240106', '094000', 'AP')")
         BaseListData.KHealth.사용여부 = True
@@ -62,6 +62,7 @@ Public Class PacsReportTests
         Assert.Equal("71 1 O'Neil 02-555-1234 06236 서울 강남구|72 1 O'Neil 02-555-1234 06236 서울 강남구",
                      Value("SELECT GROUP_CONCAT(CONCAT_WS(' ', bre_jyauto, bre_gdauto = (SELECT gd_auto FROM gd09), bre_suname, bre_tel, bre_post, bre_juso) " &
                            "ORDER BY bre_jyauto SEPARATOR '|') FROM breport"))
+        Assert.Equal("【 PNS Water's view 】" & vbCrLf & "이상 없음", Value("SELECT kh_conclusion FROM khealthreport WHERE kh_accessionnumber = 'HH2'"))
         Assert.Equal("FN", Value("SELECT status FROM order_table"))
         Assert.Equal("12345678 C1 HH1 김처방 20240106 093000 final",
                      Value("SELECT CONCAT_WS(' ', kh_organizationid, kh_patientid, kh_accessionnumber, kh_reportdoctor, kh_reportdate, kh_reporttime, kh_reportstatus) FROM khealthreport"))
@@ -113,6 +114,18 @@ Public Class PacsReportTests
         Assert.Equal("2024010001|【 요추 MRI 】" & vbCrLf & vbCrLf & "2차 판독" & vbCrLf & "추가 소견|22|박판독|22222|20240109", Report("C4"))
         Assert.Equal("1 1", Value("SELECT CONCAT_WS(' ', (SELECT COUNT(*) FROM breport), (SELECT COUNT(*) FROM gd09))"))
         Assert.Equal("R R", Value("SELECT GROUP_CONCAT(readstatus SEPARATOR ' ') FROM hisreadingtab"))
+    End Sub
+
+    <Fact>
+    Public Sub IViewReadingDoctorGivenByCodeOrNameSignsTheReport()
+        ' 7: iView_Report, whose DoctorName holds the reading doctor's code or name.
+        Clean("7")
+        Exec("DELETE FROM iView_Report")
+        Order("V1", "C6", 76, "경추 X-ray")
+        Order("V2", "C7", 77, "요추 X-ray")
+        Exec("INSERT INTO iView_Report (AccessionNumber, Reading, DoctorName, UpdateDate) VALUES ('V1', '정상', '박판독', '2024-01-08 10:00:00'), ('V2', '정상', '22', '2024-01-08 11:00:00')")
+        Call New PacsReportManagement().Run()
+        Assert.Equal({"22|박판독", "22|박판독"}, {"C6", "C7"}.Select(Function(c) Value("SELECT CONCAT_WS('|', bre_pandokjinchal, bre_docname) FROM breport WHERE bre_chart = @p0", c)))
     End Sub
 
     <Fact>

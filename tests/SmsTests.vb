@@ -108,7 +108,7 @@ Public Class SmsTests
     <Fact>
     Public Sub LongMessagesAreQueuedInPartsOfAtMost80Bytes()
         Clean()
-        Dim saR As New SMSAutoRecord With {.Saup = "01", .Jogun = "02", .Jogun1 = "", .Msg = "[NAME]님, " & New String("x"c, 69) & "가나다라마바사아자차카타파하 " & New String("y"c, 70) & "끝", .sender = "갈바의원"}
+        Dim saR As New SMSAutoRecord With {.Saup = "01", .Jogun = "02", .Jogun1 = "", .Msg = "[NAME]님, " & New String("x"c, 69) & "가나다라마바사아자차카타파하 " & New String("y"c, 70) & "\끝", .sender = "갈바의원"}
         Run("SMSAdd", saR, "L1", "홍길동", "010-1234-5678", Day(0), "", "")
 
         Dim ks = Encoding.GetEncoding(949)

@@ -119,6 +119,8 @@ Public Class StartTests
                      {row("computer_name"), row("computer_uname"), row("computer_bigo"), row("computer_ip"), row("computer_etc2"),
                       row("computer_winversion"), row("computer_framework"), row("computer_buildversion"), row("computer_versionname")})
         Assert.NotEqual("", mac)
+        ' Stamped as seen now, so the front desk's list update does not drop it as never seen before its first heartbeat.
+        Assert.Matches("^\d{4}-\d{2}-\d{2} \d{2}:\d{2}:\d{2}$", row("computer_etc1") & "")
 
         ' A registered computer whose address changed: only the address, MAC and versions are rewritten.
         Exec("UPDATE computer SET computer_uname = 'NURSE', computer_bigo = '1102', computer_ip = '10.1.1.1', computer_etc2 = '', computer_etc1 = '20250101'")
