@@ -1,4 +1,4 @@
-﻿Imports System.Windows.Forms
+Imports System.Windows.Forms
 Imports galvaVo.Models
 Imports pelnodexControls
 Imports pelnodexModCommon
