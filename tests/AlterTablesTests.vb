@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' The table maintenance run once across the clinic's computers (issue 12): AlterTablesService's claims in tablechecklog
+''' The table maintenance run once across the clinic's computers: AlterTablesService's claims in tablechecklog
 ''' and the repository's operations as the service starts them, against the tests' own databases.
 ''' </summary>
 Public Class AlterTablesTests

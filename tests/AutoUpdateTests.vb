@@ -3,7 +3,7 @@ Imports galvaVo
 Imports galvaVo.Controllers
 
 ''' <summary>
-''' Issue 8: the automatic update prompt (ClickDemonController.TryAutoUpdate / getSetting, FormManager, FrmAutoUpdate) and
+''' The automatic update prompt (ClickDemonController.TryAutoUpdate / getSetting, FormManager, FrmAutoUpdate) and
 ''' the start of the updater, which ends the process (Environment.Exit): that part runs in a child process, the xunit
 ''' console running UpdaterStartsAndTheDaemonEnds again. Dispose leaves nothing due behind for other tests' ticks.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports galvaVo.Controllers
 Imports galvaVo.Libs
 
 ''' <summary>
-''' The jobs of issue 13 (backups, helper programs, plug-ins, device links, DUR broker, install checks) driven through
+''' The daemon's jobs (backups, helper programs, plug-ins, device links, DUR broker, install checks) driven through
 ''' the daemon's form, controller and logic classes; the stand-ins' log (stubs.log beside the program) shows their calls.
 ''' Programs a test starts are ended by the test.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports galvaVo.Models
 Imports pelnodexControls
 
 ''' <summary>
-''' Issue 7: the computer message alert, the message window from the tray, the added-order alerts and the
+''' The computer message alert, the message window from the tray, the added-order alerts and the
 ''' outdated-version notice, driven through ClickDemonService / frmClickDemon as the 10-second tick and the tray menu call them.
 ''' </summary>
 Public Class MessageAlertTests

@@ -1,7 +1,7 @@
 Imports galvaVo
 Imports galvaVo.Libs
 
-''' <summary>The start (issue 4) and this computer's identity, registration, heartbeat and exit (issue 6).</summary>
+''' <summary>The start and this computer's identity, registration, heartbeat and exit.</summary>
 Public Class StartTests
     Private Shared ReadOnly Ini As String = Application.StartupPath & "\SuClient.ini"
 

@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' The notice computer's jobs with the vendor's central server (issue 11), run through frmClickDemon's own private
+''' The notice computer's jobs with the vendor's central server, run through frmClickDemon's own private
 ''' duties and the controller's service against the stand-in cpm database that SuClient.ini [Server] points at.
 ''' </summary>
 Public Class SyncTests
