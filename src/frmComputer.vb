@@ -102,9 +102,9 @@ Public Class frmComputer
         Dim cSub() As String
         Dim cIP As String = ""
         Dim cLastTime As String = ""
+        Dim BuildVersion As String = ""
         Dim WinVersion As String = ""
-        Dim WinVersionName As String = ""
-        Dim FrameWork As String = ""
+        Dim VersionName As String = ""
         Dim FrameWorkVersion As String
         ' Stored as "1" or "0", and computerSeek checks only for "1".
         Dim excludingMessages As String = If(chkIsMessages.Checked = True, "1", "0")
@@ -146,7 +146,7 @@ Public Class frmComputer
         '컴퓨터 IP설정
         cIP = Trim(txtIP.Text)
 
-        Dim chkMACAddress As String = ""
+        Dim cMacAddress As String = ""
 
         ' Only a non-empty IP is validated and used to look up the MAC address. With no IP,
         ' computer_etc2 is saved empty, and txtMacAddress is never read here.
@@ -158,21 +158,21 @@ Public Class frmComputer
                 txtIP.Focus()
                 Exit Sub
             Else
-                Dim ss() As String = Split(cIP, ".")
+                Dim ipParts() As String = Split(cIP, ".")
                 ' Exactly four parts are required. An empty part, as in "1..2.3", passes this
                 ' count but fails IsNumeric below.
-                If UBound(ss) <> 3 Then
+                If UBound(ipParts) <> 3 Then
                     Msg("아이피는 입력형식이 맞지 않습니다.!!", MessageBoxButtons.OK, 1, "")
                     txtIP.Focus()
                     Exit Sub
                 End If
                 For i As Integer = 0 To 3
-                    If IsNumeric(ss(i)) = False Then
+                    If IsNumeric(ipParts(i)) = False Then
                         MsgBox("아이피는 숫자로만 입력하여야 합니다.!!")
                         txtIP.Focus()
                         Exit Sub
                     Else
-                        If (Val(ss(i)) < 0) Or (Val(ss(i)) > 254) Then
+                        If (Val(ipParts(i)) < 0) Or (Val(ipParts(i)) > 254) Then
                             MsgBox("아이피는 1~254사이의 숫자로만 입력하여야 합니다.!!")
                             txtIP.Focus()
                             Exit Sub
@@ -182,7 +182,7 @@ Public Class frmComputer
             End If
 
             'HTS 에서 MACAddress 받아오도록 수정
-            chkMACAddress = getMACAddressFromIP(cIP)
+            cMacAddress = getMACAddressFromIP(cIP)
 
         End If
         '최종접속시간 설정
@@ -191,13 +191,13 @@ Public Class frmComputer
         ' stored as "YYYYMMDDhhmmss". The version values are this computer's own only when
         ' txtName names it; another computer's row keeps the versions it has stored.
         If cName = COMNAME Then
-            WinVersionName = modMe.getWindowsVersionDetail("", "", WinVersion, FrameWork)
+            WinVersion = modMe.getWindowsVersionDetail("", "", BuildVersion, VersionName)
             FrameWorkVersion = pelnodexModCommon.CsWindow.FrameWork.GetVersionText(True)
         Else
             Using cmd As New MySql.Data.MySqlClient.MySqlCommand("SELECT computer_winversion, computer_framework, computer_buildversion, computer_versionname FROM computer WHERE computer_name = @name", myCon)
                 cmd.Parameters.AddWithValue("@name", cName)
                 Using rd = cmd.ExecuteReader()
-                    If rd.Read() Then WinVersionName = rd(0) & "" : FrameWorkVersion = rd(1) & "" : WinVersion = rd(2) & "" : FrameWork = rd(3) & ""
+                    If rd.Read() Then WinVersion = rd(0) & "" : FrameWorkVersion = rd(1) & "" : BuildVersion = rd(2) & "" : VersionName = rd(3) & ""
                 End Using
             End Using
         End If
@@ -206,16 +206,16 @@ Public Class frmComputer
         ' one. Every listed column is rewritten rather than merged with the old row.
         Strsql = " REPLACE INTO computer "
         ' This column order must match the VALUES list below. computer_winversion gets
-        ' WinVersionName, computer_buildversion gets WinVersion, computer_versionname gets
-        ' FrameWork, and computer_port and computer_etc3 get ''.
+        ' WinVersion, computer_buildversion gets BuildVersion, computer_versionname gets
+        ' VersionName, and computer_port and computer_etc3 get ''.
         Strsql &= vbCrLf & " ( computer_name, computer_uname, computer_bigo, computer_ip, computer_port, computer_etc1, computer_etc2, computer_etc3, computer_winversion, computer_framework, computer_buildversion, computer_versionname, computer_excludingmessages ) "
         Strsql &= vbCrLf & " VALUES ( "
         ' computer_bigo is the two-character department code followed by up to three two-character
         ' sub codes. For example, "11" & "03" & "05" & "" gives "110305". The first two sub codes
         ' are padded to two characters, so "11" & "" & "05" gives "11  05" and the later code
         ' keeps its place when it is read back by position.
-        Strsql &= String.Format("{0} '{1}', '{2}', '{3}{4,-2}{5,-2}{6}', '{7}', '', '{8}', '{9}', '', '{10}', '{11}', '{12}', ", vbCrLf, SqlText(cName), SqlText(cUName), SqlText(cBu), SqlText(cSub(0)), SqlText(cSub(1)), SqlText(cSub(2)), SqlText(cIP), SqlText(cLastTime), SqlText(chkMACAddress), SqlText(WinVersionName), SqlText(FrameWorkVersion), SqlText(WinVersion))
-        Strsql &= String.Format("{0} '{1}', '{2}' ) ", vbCrLf, SqlText(FrameWork), excludingMessages)
+        Strsql &= String.Format("{0} '{1}', '{2}', '{3}{4,-2}{5,-2}{6}', '{7}', '', '{8}', '{9}', '', '{10}', '{11}', '{12}', ", vbCrLf, SqlText(cName), SqlText(cUName), SqlText(cBu), SqlText(cSub(0)), SqlText(cSub(1)), SqlText(cSub(2)), SqlText(cIP), SqlText(cLastTime), SqlText(cMacAddress), SqlText(WinVersion), SqlText(FrameWorkVersion), SqlText(BuildVersion))
+        Strsql &= String.Format("{0} '{1}', '{2}' ) ", vbCrLf, SqlText(VersionName), excludingMessages)
         My_EXECUTE(myCon, Strsql, "")
 
         Clear()
@@ -273,8 +273,8 @@ Public Class frmComputer
 
     Private Sub BuseoLoad()
         Dim Strsql As String
-        Dim temp1 As String
-        Dim temp2 As String
+        Dim buCode As String
+        Dim buName As String
         Dim dt As DataTable
         Dim myRow As DataRow
 
@@ -295,9 +295,9 @@ Public Class frmComputer
         End If
 
         For Each myRow In dt.Rows
-            temp1 = Trim(myRow.Item("Bu") & "")
-            temp2 = Trim(myRow.Item("kt_myung") & "")
-            CmbBu.Items.Add(temp1 & " " & temp2)
+            buCode = Trim(myRow.Item("Bu") & "")
+            buName = Trim(myRow.Item("kt_myung") & "")
+            CmbBu.Items.Add(buCode & " " & buName)
         Next
 
         dt = Nothing
@@ -594,12 +594,12 @@ Public Class frmComputer
         Dim Strsql As String
         Dim dt As DataTable
         Dim myRow As DataRow
-        Dim temp02 As String
-        Dim temp03 As String
+        Dim doctorCode As String
+        Dim doctorName As String
         Dim ymd As String
-        Dim chk As String
+        Dim lastCode As String
 
-        chk = ""
+        lastCode = ""
 
         cmbSub1.Items.Clear()
 
@@ -618,14 +618,14 @@ Public Class frmComputer
         End If
 
         For Each myRow In dt.Rows
-            temp02 = Trim(myRow.Item("doctor_code") & "")
-            temp03 = Trim(myRow.Item("doctor_myung") & "")
+            doctorCode = Trim(myRow.Item("doctor_code") & "")
+            doctorName = Trim(myRow.Item("doctor_myung") & "")
 
             ' Rows come ordered by code and then doctor_ymd descending, so keeping the first row
             ' per code keeps its latest entry.
-            If Trim(chk) <> Trim(temp02) Then
-                cmbSub1.Items.Add(temp02 & " " & temp03)
-                chk = Trim(temp02)
+            If Trim(lastCode) <> Trim(doctorCode) Then
+                cmbSub1.Items.Add(doctorCode & " " & doctorName)
+                lastCode = Trim(doctorCode)
             End If
         Next
         dt = Nothing
@@ -659,8 +659,8 @@ Public Class frmComputer
         Dim Strsql As String
         Dim dt As DataTable
         Dim myRow As DataRow
-        Dim temp01 As String
-        Dim temp02 As String
+        Dim stationCode As String
+        Dim stationName As String
 
         cmbSub1.Items.Clear()
         cmbSub2.Items.Clear()
@@ -678,11 +678,11 @@ Public Class frmComputer
         cmbSub1.Items.Add("00 전병동")
 
         For Each myRow In dt.Rows
-            temp01 = Trim(myRow.Item("bsb_station") & "")
-            temp02 = Trim(myRow.Item("bsb_stationname") & "")
-            cmbSub1.Items.Add(temp01 & " " & temp02)
-            cmbSub2.Items.Add(temp01 & " " & temp02)
-            cmbSub3.Items.Add(temp01 & " " & temp02)
+            stationCode = Trim(myRow.Item("bsb_station") & "")
+            stationName = Trim(myRow.Item("bsb_stationname") & "")
+            cmbSub1.Items.Add(stationCode & " " & stationName)
+            cmbSub2.Items.Add(stationCode & " " & stationName)
+            cmbSub3.Items.Add(stationCode & " " & stationName)
         Next
 
         dt = Nothing
