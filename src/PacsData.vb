@@ -42,8 +42,7 @@ AND EXTENSION1 = 'C' "
 
         If dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows
-                Dim model As New PacsModel(pacsGubun, dr)
-                resultList.Add(model)
+                resultList.Add(New PacsModel(pacsGubun, dr))
             Next
         End If
 

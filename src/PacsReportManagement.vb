@@ -156,8 +156,7 @@ Public Class PacsReportManagement
             If IsDBNull(tTbl.Rows(0)("bremax")) Or Trim(tTbl.Rows(0)("bremax") & "") = "" Then
                 MaxYearNo = Left$(Ak.StudyDate, 6) & "0001"
             Else
-                Dim temp As String = Format(CInt(CDbl(Mid(Trim(tTbl.Rows(0)("bremax") & ""), 7)) + 1), "0000")
-                MaxYearNo = Left$(Ak.StudyDate, 6) & temp
+                MaxYearNo = Left$(Ak.StudyDate, 6) & Format(CInt(CDbl(Mid(Trim(tTbl.Rows(0)("bremax") & ""), 7)) + 1), "0000")
             End If
         End Using
     End Function
@@ -247,7 +246,7 @@ Public Class PacsReportManagement
             Return 0
         End If
 
-        Dim info As Double = 0
+        Dim mcAuto As Double = 0
         jyTbl = $"jy{Left(ak.StudyDate, 6)}"
 
         JinDB = WSREC.JinryoDir & ak.Saup
@@ -261,10 +260,10 @@ Public Class PacsReportManagement
         AND jy_dc <> '1' "
 
         Dim jyTable As DataTable = My_SELECT(myCon, query, JinDB)
-        If jyTable.Rows.Count > 0 Then info = jyTable.Rows(0)("jy_mcauto")
+        If jyTable.Rows.Count > 0 Then mcAuto = jyTable.Rows(0)("jy_mcauto")
         jyTable.Dispose()
 
-        Return info
+        Return mcAuto
     End Function
 
     Private Function ChUpdateFromMcAuto(ak As AccessKey, mcAuto As Double, jyTbl As String, JinDB As String) As Boolean
@@ -436,7 +435,7 @@ Public Class PacsReportManagement
         Dim akTbl As DataTable
 
         Dim ak As AccessKey
-        Dim psayu As BReportData
+        Dim BR As BReportData
         Dim work_Date As String
         Dim opinion1, opinion2, opinion3 As String
         Dim SaveDataExist As Boolean
@@ -448,9 +447,9 @@ Public Class PacsReportManagement
         Dim OldYmd As String = ""
         Dim OldJinchal As String = ""
 
-        Dim PrntFlag As String
-        Dim PressYn As String
-        Dim ConFirmChk As String
+        Dim readingDate As String
+        Dim pandokDate As String
+        Dim confirmDate As String
 
         Dim Today As String = Format(Date.Today, "yyyyMMdd")
 
@@ -470,19 +469,19 @@ Public Class PacsReportManagement
         If PACSResult.Rows.Count > 0 Then
             ak = New AccessKey
             For Each row1 As DataRow In PACSResult.Rows
-                psayu = New BReportData
+                BR = New BReportData
                 SaveDataExist = False
 
                 ak.AccessNumber = ""
-                psayu.Result = ""
-                psayu.PandokJinchal = ""
+                BR.Result = ""
+                BR.PandokJinchal = ""
 
                 ak.AccessNumber = row1("AccessNumber") & ""
                 If Trim(WSREC.Setup19) = "1" Or Trim(WSREC.Setup19) = "E" Then
                     If UCase(Trim(row1("readingcode"))) = "U" Then
-                        psayu.Result = Trim(row1("Result") & "")
+                        BR.Result = Trim(row1("Result") & "")
                     Else
-                        psayu.Result = Trim(row1("opinion") & "")
+                        BR.Result = Trim(row1("opinion") & "")
                     End If
                 ElseIf Trim(WSREC.Setup19) = "5" Or Trim(WSREC.Setup19) = "6" Then
                     opinion1 = Trim(row1("Opinion1") & "")
@@ -490,33 +489,32 @@ Public Class PacsReportManagement
                     opinion3 = Trim(row1("Opinion3") & "")
 
                     If Trim(opinion1) <> "" Then
-                        psayu.Result = psayu.Result & vbCrLf & opinion1
+                        BR.Result = BR.Result & vbCrLf & opinion1
                     End If
                     If Trim(opinion2) <> "" Then
-                        psayu.Result = psayu.Result & vbCrLf & opinion2
+                        BR.Result = BR.Result & vbCrLf & opinion2
                     End If
                     If Trim(opinion3) <> "" Then
-                        psayu.Result = psayu.Result & vbCrLf & opinion3
+                        BR.Result = BR.Result & vbCrLf & opinion3
                     End If
                 End If
                 work_Date = Trim(row1("Orderdate") & "")
-                psayu.Result = GetStr(psayu.Result, 0)
+                BR.Result = GetStr(BR.Result, 0)
 
-                psayu.DocName = Trim(row1("PhysicianName") & "")
-                psayu.PandokJinchal = Trim(row1("PhysicianID") & "")
+                BR.DocName = Trim(row1("PhysicianName") & "")
+                BR.PandokJinchal = Trim(row1("PhysicianID") & "")
 
-                doctorMeonheoSeek(psayu.PandokJinchal, work_Date, psayu.Menheo)
+                doctorMeonheoSeek(BR.PandokJinchal, work_Date, BR.Menheo)
 
                 work_Date = Left$(Trim(row1("studydate") & ""), 8)
-                ConFirmChk = Trim(row1("ConfirmDate") & "")
-                PrntFlag = Trim(row1("ReadingDate") & "")
-                PressYn = If(ConFirmChk = "", PrntFlag, ConFirmChk)
+                confirmDate = Trim(row1("ConfirmDate") & "")
+                readingDate = Trim(row1("ReadingDate") & "")
+                pandokDate = If(confirmDate = "", readingDate, confirmDate)
 
                 SqlCmd = " SELECT * FROM ak "
                 SqlCmd = SqlCmd & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "' "
                 akTbl = My_SELECT(myCon, SqlCmd, "")
                 If akTbl.Rows.Count > 0 Then
-                    Dim ACNO As String = akTbl.Rows(0).Item("ak_accessnumber") & ""
                     ak.Saup = Trim(akTbl.Rows(0).Item("ak_saup") & "")
                     ak.Category = Trim(akTbl.Rows(0).Item("ak_weibgu") & "")
                     ak.Chart = Trim(akTbl.Rows(0).Item("ak_chart") & "")
@@ -540,11 +538,11 @@ Public Class PacsReportManagement
                         OldYuhyng = ak.ExamType
                         OldYmd = ak.StudyDate
                         OldJinchal = ak.Jinchal
-                        psayu.Num = MaxYearNo(ak)
+                        BR.Num = MaxYearNo(ak)
                         SaveDataExist = True
                     End If
 
-                    PacsSave(Today, SaveDataExist, work_Date, ak, psayu, PressYn)
+                    PacsSave(Today, SaveDataExist, work_Date, ak, BR, pandokDate)
                 End If
                 akTbl = Nothing
 
@@ -579,9 +577,6 @@ Public Class PacsReportManagement
         Dim sqlcon As String
         Dim akTbl As DataTable
 
-        Dim ACNO As String
-        Dim ResultText As String
-
         Dim Oldsaup As String = ""
         Dim OldWeibgu As String = ""
         Dim OldChart As String = ""
@@ -609,11 +604,9 @@ Public Class PacsReportManagement
                 SaveDataExist = False
 
                 DataKey = row1("oID")
-                ACNO = Trim(row1("pacsocsbridgekey") & "")
-                ak.AccessNumber = ACNO
+                ak.AccessNumber = Trim(row1("pacsocsbridgekey") & "")
 
-                ResultText = Trim(row1("reporttext") & "")
-                BR.Result = ResultText
+                BR.Result = Trim(row1("reporttext") & "")
                 work_Date = Format(row1.Item("timedate"), "yyyyMMddHHmmss")
 
                 BR.PandokJinchal = ""
@@ -623,7 +616,6 @@ Public Class PacsReportManagement
                 SqlCmd &= " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "' "
                 akTbl = My_SELECT(myCon, SqlCmd, "")
                 If akTbl.Rows.Count > 0 Then
-                    Dim ACNO2 As String = Trim(akTbl.Rows(0).Item("ak_accessnumber") & "")
                     ak.Saup = Trim(akTbl.Rows(0).Item("ak_saup") & "")
                     ak.Category = Trim(akTbl.Rows(0).Item("ak_weibgu") & "")
                     ak.Chart = Trim(akTbl.Rows(0).Item("ak_chart") & "")
@@ -668,7 +660,7 @@ Public Class PacsReportManagement
 
 
     Private Sub PACSReportIVIEW()
-        Dim Oldsaup As String = ""
+        Dim oldKey As String = ""
 
         Dim saveChk As Boolean = False
 
@@ -725,10 +717,10 @@ Public Class PacsReportManagement
                     ak.LinkNo = akRow.LinkNumber
 
                     Dim curKey = $"{Trim(ak.Saup)}{Trim(ak.Category)}{Trim(ak.Chart)}{Trim(ak.ExamType)}{Trim(ak.Jinchal)}{Trim(ak.StudyDate)}"
-                    If Trim(Oldsaup) <> Trim(curKey) Then
+                    If Trim(oldKey) <> Trim(curKey) Then
                         BR.Num = MaxYearNo(ak)
                         saveChk = True
-                        Oldsaup = Trim(curKey)
+                        oldKey = Trim(curKey)
                     End If
                     PacsSave(Today, saveChk, accessDate, ak, BR, dateStr)
                 End If
@@ -747,8 +739,6 @@ Public Class PacsReportManagement
         Dim SqlCmd As String
         Dim sqlconmain As String
         Dim akTbl As DataTable
-
-        Dim ResultText As String
 
         Dim Oldsaup As String = ""
         Dim OldWeibgu As String = ""
@@ -778,8 +768,7 @@ Public Class PacsReportManagement
                 BR.PandokJinchal = ""
 
                 ak.AccessNumber = Trim(row1("accession_no") & "")
-                ResultText = Trim(row1("diagnosis") & "")
-                BR.Result = GetStr(ResultText, 0)
+                BR.Result = GetStr(Trim(row1("diagnosis") & ""), 0)
 
                 BR.PandokJinchal = ""
 
@@ -788,7 +777,6 @@ Public Class PacsReportManagement
                 SqlCmd = SqlCmd & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "'  "
                 akTbl = My_SELECT(myCon, SqlCmd, "")
                 If akTbl.Rows.Count > 0 Then
-                    Dim ACNO2 As String = Trim(akTbl.Rows(0).Item("ak_accessnumber") & "")
                     ak.Saup = Trim(akTbl.Rows(0).Item("ak_saup") & "")
                     ak.Category = Trim(akTbl.Rows(0).Item("ak_weibgu") & "")
                     ak.Chart = Trim(akTbl.Rows(0).Item("ak_chart") & "")
@@ -837,7 +825,7 @@ Public Class PacsReportManagement
         Dim sqlcon As String
         Dim akTbl As DataTable
 
-        Dim OldYmd As String = ""
+        Dim oldKey As String = ""
 
         Dim work_Date As String
         Dim work_Time As String
@@ -850,7 +838,7 @@ Public Class PacsReportManagement
         Dim BR As BReportData
         Dim ak As AccessKey
         Dim SaveDataExist As Boolean
-        Dim Ref_Result As String
+        Dim curKey As String
 
         If PACSResult.Rows.Count > 0 Then
             ak = New AccessKey
@@ -890,12 +878,12 @@ Public Class PacsReportManagement
                     ak.DupCount = Trim(akTbl.Rows(0).Item("ak_dup") & "")
                     ak.LinkNo = Trim(akTbl.Rows(0).Item("ak_linknumber") & "")
 
-                    Ref_Result = Trim(ak.Saup) & Trim(ak.Category) & Trim(ak.Chart) & Trim(ak.ExamType) & Trim(ak.Jinchal) & Trim(ak.StudyDate)
+                    curKey = Trim(ak.Saup) & Trim(ak.Category) & Trim(ak.Chart) & Trim(ak.ExamType) & Trim(ak.Jinchal) & Trim(ak.StudyDate)
 
-                    If Trim(OldYmd) <> Trim(Ref_Result) Then
+                    If Trim(oldKey) <> Trim(curKey) Then
                         BR.Num = MaxYearNo(ak)
                         SaveDataExist = True
-                        OldYmd = Trim(Ref_Result)
+                        oldKey = Trim(curKey)
                     End If
                     PacsSave(Today, SaveDataExist, work_Date, ak, BR, work_Time)
                 End If
@@ -925,10 +913,10 @@ Public Class PacsReportManagement
         Dim readymd As String
         Dim readtime As String
 
-        Dim OldYmd As String = ""
+        Dim oldKey As String = ""
 
         Dim Today As String = Format(Date.Today, "yyyyMMdd")
-        Dim Ref_Result As String
+        Dim curKey As String
         sqlcon = " SELECT * FROM rayinterface "
         sqlcon &= vbLf & " WHERE message_gu = 'ORU' "
         sqlcon &= vbLf & " AND event_gu = 'UPD' "
@@ -973,11 +961,11 @@ Public Class PacsReportManagement
                     ak.DupCount = Trim(akTbl.Rows(0).Item("ak_dup") & "")
                     ak.LinkNo = Trim(akTbl.Rows(0).Item("ak_linknumber") & "")
 
-                    Ref_Result = Trim(ak.Saup) & Trim(ak.Category) & Trim(ak.Chart) & Trim(ak.ExamType) & Trim(ak.Jinchal) & Trim(ak.StudyDate)
-                    If Trim(OldYmd) <> Trim(Ref_Result) Then
+                    curKey = Trim(ak.Saup) & Trim(ak.Category) & Trim(ak.Chart) & Trim(ak.ExamType) & Trim(ak.Jinchal) & Trim(ak.StudyDate)
+                    If Trim(oldKey) <> Trim(curKey) Then
                         BR.Num = MaxYearNo(ak)
                         SaveDataExist = True
-                        OldYmd = Trim(Ref_Result)
+                        oldKey = Trim(curKey)
                     End If
                     PacsSave(Today, SaveDataExist, readymd, ak, BR, readymd & readtime)
                 End If
@@ -1067,7 +1055,6 @@ ORDER BY patid ASC, accessno ASC "
             SqlCmd = SqlCmd & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "' "
             akTbl = My_SELECT(myCon, SqlCmd, "")
             If akTbl.Rows.Count > 0 Then
-                Dim ACNO2 As String = akTbl.Rows(0).Item("ak_accessnumber") & ""
                 ak.Saup = Trim(akTbl.Rows(0).Item("ak_saup") & "")
                 ak.Category = Trim(akTbl.Rows(0).Item("ak_weibgu") & "")
                 ak.Chart = Trim(akTbl.Rows(0).Item("ak_chart") & "")
@@ -1177,7 +1164,6 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
             SqlCmd = SqlCmd & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "' "
             akTbl = My_SELECT(myCon, SqlCmd, "")
             If akTbl.Rows.Count > 0 Then
-                Dim ACNO2 As String = akTbl.Rows(0).Item("ak_accessnumber") & ""
                 ak.Saup = Trim(akTbl.Rows(0).Item("ak_saup") & "")
                 ak.Category = Trim(akTbl.Rows(0).Item("ak_weibgu") & "")
                 ak.Chart = Trim(akTbl.Rows(0).Item("ak_chart") & "")
@@ -1295,7 +1281,6 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
             SqlCmd = SqlCmd & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "' "
             akTbl = My_SELECT(myCon, SqlCmd, "")
             If akTbl.Rows.Count > 0 Then
-                Dim ACNO2 As String = akTbl.Rows(0).Item("ak_accessnumber") & ""
                 ak.Saup = Trim(akTbl.Rows(0).Item("ak_saup") & "")
                 ak.Category = Trim(akTbl.Rows(0).Item("ak_weibgu") & "")
                 ak.Chart = Trim(akTbl.Rows(0).Item("ak_chart") & "")
@@ -1404,7 +1389,6 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                 SqlCmd &= vbLf & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "'  "
                 akTbl = My_SELECT(myCon, SqlCmd, "")
                 If akTbl.Rows.Count > 0 Then
-                    Dim ACNO2 As String = akTbl.Rows(0)("ak_accessnumber") & ""
                     ak.Saup = akTbl.Rows(0)("ak_saup") & ""
                     ak.Category = akTbl.Rows(0)("ak_weibgu") & ""
                     ak.Chart = akTbl.Rows(0)("ak_chart") & ""
@@ -1482,8 +1466,8 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                 BR.Result = Trim(row1("Conclusion") & "") & vbCrLf & Trim(row1("report_text") & "")
                 BR.Result = GetStr(BR.Result, 0)
 
-                Dim pandokDocName = Trim(row1("CREATOR_ID") & "")
-                Dim pandokJinchal = Trim(row1("CREATOR_NAME") & "")
+                Dim pandokDoctorId = Trim(row1("CREATOR_ID") & "")
+                Dim pandokDocName = Trim(row1("CREATOR_NAME") & "")
 
                 ak.AccessNumber = Trim(row1("exam_id") & "")
                 SqlCmd = " SELECT * FROM ak "
@@ -1517,7 +1501,7 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                         SaveDataExist = True
                     End If
 
-                    BR.PandokJinchal = jinchalCodeSeekFromName(pandokJinchal, ak.StudyDate)
+                    BR.PandokJinchal = jinchalCodeSeekFromName(pandokDocName, ak.StudyDate)
                     PacsSave(Today, SaveDataExist, "", ak, BR, appointDttm)
                 End If
                 akTbl.Dispose()
@@ -1581,7 +1565,6 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                 SqlCmd = SqlCmd & vbLf & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "'  "
                 akTbl = My_SELECT(myCon, SqlCmd, "")
                 If akTbl.Rows.Count > 0 Then
-                    Dim ACNO2 As String = akTbl.Rows(0).Item("ak_accessnumber") & ""
                     ak.Saup = akTbl.Rows(0).Item("ak_saup") & ""
                     ak.Category = akTbl.Rows(0).Item("ak_weibgu") & ""
                     ak.Chart = akTbl.Rows(0).Item("ak_chart") & ""
@@ -1669,7 +1652,6 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                 SqlCmd = SqlCmd & vbLf & " WHERE ak_accessnumber = '" & EscapeSql(ak.AccessNumber) & "'  "
                 akTbl = My_SELECT(myCon, SqlCmd, WSREC.DBDir)
                 If akTbl.Rows.Count > 0 Then
-                    Dim ACNO2 As String = akTbl.Rows(0).Item("ak_accessnumber") & ""
                     ak.Saup = akTbl.Rows(0).Item("ak_saup") & ""
                     ak.Category = akTbl.Rows(0).Item("ak_weibgu") & ""
                     ak.Chart = akTbl.Rows(0).Item("ak_chart") & ""
