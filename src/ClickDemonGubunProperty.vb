@@ -38,7 +38,7 @@ Public Structure AccessKey
     ''' Two keys match on site, category, chart, exam type, visit type and study date only.
     ''' DupCount, the auto numbers, LinkNo and AccessNumber are not compared.
     ''' </summary>
-    Public Function EqaulsKey(akR As AccessKey) As Boolean
+    Public Function EqualsKey(akR As AccessKey) As Boolean
         If Me.Saup = akR.Saup AndAlso
             Me.Category = akR.Category AndAlso
             Me.Chart = akR.Chart AndAlso

@@ -1710,7 +1710,7 @@ WHERE Accessno = '{EscapeSql(ak.AccessNumber)}' "
                 Dim reportData = New BReportData()
                 reportData.Result = unread.Report
 
-                Dim savedataExist = (currentAKey.EqaulsKey(oldAKey) = False)
+                Dim savedataExist = (currentAKey.EqualsKey(oldAKey) = False)
                 If savedataExist Then
                     oldAKey = currentAKey
                     reportData.Num = MaxYearNo(currentAKey)
