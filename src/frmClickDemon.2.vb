@@ -85,8 +85,8 @@ Partial Public Class frmClickDemon
         Dim vversion As String
         Dim vFrame As String
 
-        Dim realV1 As String = ""
-        Dim realV2 As String = ""
+        Dim buildVersion As String = ""
+        Dim versionName As String = ""
 
         TableExist(myCon, "", WSREC.DBDir, "computer", True)
 
@@ -96,7 +96,7 @@ Partial Public Class frmClickDemon
         If Trim(comIP) <> "" Then vMAC = getMACAddressFromIP(comIP)
 
         ''윈도우버전 and 빌드버전 and 버전명
-        vversion = getWindowsVersionDetail("", "", realV1, realV2)
+        vversion = getWindowsVersionDetail("", "", buildVersion, versionName)
 
         '' framework 버전
         vFrame = CsWindow.FrameWork.GetVersionText(True)
@@ -114,7 +114,7 @@ Partial Public Class frmClickDemon
             strQuery = strQuery & vbCrLf & " ( computer_name, computer_uname, computer_bigo, computer_ip, computer_port, computer_etc1, computer_etc2, computer_etc3, computer_winversion, computer_framework, computer_buildversion, "
             strQuery = strQuery & " computer_versionname ) "
             strQuery = strQuery & vbCrLf & " VALUES ( "
-            strQuery = strQuery & vbCrLf & " '" & COMNAME & "', '', '99', '" & comIP & "', '', DATE_FORMAT(now(), '%Y-%m-%d %H:%i:%s'), '" & vMAC & "', '', '" & vversion & "', '" & vFrame & "', '" & realV1 & "', '" & realV2 & "' ) "
+            strQuery = strQuery & vbCrLf & " '" & COMNAME & "', '', '99', '" & comIP & "', '', DATE_FORMAT(now(), '%Y-%m-%d %H:%i:%s'), '" & vMAC & "', '', '" & vversion & "', '" & vFrame & "', '" & buildVersion & "', '" & versionName & "' ) "
 
             My_EXECUTE(myCon, strQuery, "")
         Else
@@ -129,16 +129,16 @@ Partial Public Class frmClickDemon
                Trim(tmpRs.Rows(0).Item("computer_winversion") & "") <> Trim(vversion) Or
                Trim(tmpRs.Rows(0).Item("computer_framework") & "") = "" Or
                Trim(tmpRs.Rows(0).Item("computer_framework") & "") <> Trim(vFrame) Or
-               Trim(tmpRs.Rows(0).Item("computer_buildversion") & "") <> Trim(realV1) Or
-               Trim(tmpRs.Rows(0).Item("computer_versionname") & "") <> Trim(realV2) Then
+               Trim(tmpRs.Rows(0).Item("computer_buildversion") & "") <> Trim(buildVersion) Or
+               Trim(tmpRs.Rows(0).Item("computer_versionname") & "") <> Trim(versionName) Then
 
                 strSql = " UPDATE computer SET "
                 strSql = strSql & vbCrLf & " computer_ip = '" & comIP & "', "
                 strSql = strSql & vbCrLf & " computer_etc2 = '" & vMAC & "',  "
                 strSql = strSql & vbCrLf & " computer_winversion = '" & vversion & "', "
                 strSql = strSql & vbCrLf & " computer_framework = '" & vFrame & "', "
-                strSql = strSql & vbCrLf & " computer_buildversion = '" & realV1 & "', "
-                strSql = strSql & vbCrLf & " computer_versionname = '" & realV2 & "' "
+                strSql = strSql & vbCrLf & " computer_buildversion = '" & buildVersion & "', "
+                strSql = strSql & vbCrLf & " computer_versionname = '" & versionName & "' "
                 strSql = strSql & vbCrLf & " WHERE computer_name = '" & COMNAME & "' "
 
                 My_EXECUTE(myCon, strSql, "")
@@ -169,10 +169,9 @@ Partial Public Class frmClickDemon
         tmrDemon.Enabled = False
 
         'DB 연결 여부 확인
-        If myCon.State <> 1 Then dbLoad(Application.StartupPath & "\", myCon, True)
-        ' A State of 1 is ConnectionState.Open. If the reload failed, the pass ends here, so
-        ' AddTick is not called for it.
-        If myCon.State <> 1 Then
+        If myCon.State <> ConnectionState.Open Then dbLoad(Application.StartupPath & "\", myCon, True)
+        ' If the reload failed, the pass ends here, so AddTick is not called for it.
+        If myCon.State <> ConnectionState.Open Then
             tmrDemon.Enabled = True
             Exit Sub
         End If
@@ -358,7 +357,7 @@ Partial Public Class frmClickDemon
         Dim tmpRS As DataTable
         Dim tmpSql As String
         Dim tmpSql2 As String
-        Dim qty As Double
+        Dim smsAuto As Double
 
         Dim tmpArr() As String = Split(WSREC.Setup222, ",")
         ' At least two comma-separated values are needed, with the server first and the id second.
@@ -392,12 +391,12 @@ Partial Public Class frmClickDemon
         If tmpRS.Rows.Count > 0 Then
             For Each rRow As DataRow In tmpRS.Rows
                 ' sms_auto is the row key for both flag updates below.
-                qty = rRow("sms_auto")
+                smsAuto = rRow("sms_auto")
 
                 If SMSSend_Click(rRow, svCon) = True Then
                     tmpSql2 = "UPDATE brsmslist SET "
                     tmpSql2 = tmpSql2 & vbCrLf & " sms_click ='Y' "
-                    tmpSql2 = tmpSql2 & vbCrLf & " WHERE sms_auto = " & qty & " "
+                    tmpSql2 = tmpSql2 & vbCrLf & " WHERE sms_auto = " & smsAuto & " "
 
                     ' The click flag is written before the center send is tried, so a failed
                     ' center send does not resend the smslist row.
@@ -407,7 +406,7 @@ Partial Public Class frmClickDemon
                     If SMSSend_Center(rRow, sqlCon) = True Then
                         tmpSql2 = "UPDATE brsmslist SET "
                         tmpSql2 = tmpSql2 & vbCrLf & " sms_center ='Y' "
-                        tmpSql2 = tmpSql2 & vbCrLf & " WHERE sms_auto = " & qty & " "
+                        tmpSql2 = tmpSql2 & vbCrLf & " WHERE sms_auto = " & smsAuto & " "
 
                         My_EXECUTE(myCon, tmpSql2, "")
                     End If
@@ -431,19 +430,19 @@ Partial Public Class frmClickDemon
     Private Function SMSSend_Click(dR As DataRow, svCon As MySqlConnection) As Boolean
         ' 클라이언트 초진, 재진 소견서 보낸다.
         Dim strSQL As String
-        Dim tmprec As String
-        Dim Setup As String
+        Dim smsSaup As String
+        Dim branchNo As String
 
 
         Try
-            Setup = Mid(WSREC.Setup219, 5)
+            branchNo = Mid(WSREC.Setup219, 5)
 
             If UCase(Trim(dR("sms_click") & "")) = "N" Then
-                tmprec = dR("sms_saup")
+                smsSaup = dR("sms_saup")
                 ' A non-numeric sms_saup falls back to "01", and Val("01") = 1 selects WKSREC(1).
-                If IsNumeric(tmprec) = False Then tmprec = "01"
+                If IsNumeric(smsSaup) = False Then smsSaup = "01"
 
-                With WKSREC(CInt(Val(tmprec)))
+                With WKSREC(CInt(Val(smsSaup)))
                     strSQL = " REPLACE INTO smslist ( " &
                                      "sms_saupno, sms_daepyo, sms_sangho, sms_yoyangno, sms_branchno," &
                                      vbCrLf & " sms_sendymd, sms_reserve, sms_chart, sms_name, sms_hptel, sms_dup, sms_msg, " &
@@ -467,7 +466,7 @@ Partial Public Class frmClickDemon
                         cmd.Parameters.AddWithValue("@daepyo", .Daepyo)
                         cmd.Parameters.AddWithValue("@sangho", .SangHo)
                         cmd.Parameters.AddWithValue("@yoyangno", .Yoyangno)
-                        cmd.Parameters.AddWithValue("@branchno", Setup)
+                        cmd.Parameters.AddWithValue("@branchno", branchNo)
                         cmd.Parameters.AddWithValue("@sendymd", GetStr(dR("sms_sendymd") & "", 0))
                         cmd.Parameters.AddWithValue("@reserve", GetStr(dR("sms_reserve") & "", 0))
                         cmd.Parameters.AddWithValue("@chart", Trim(dR("sms_chart") & ""))

@@ -33,7 +33,7 @@ GetFirst:
         End If
 
         Dim dt As DataTable = My_SELECT(myCon, sSql)
-        Dim sHptel As String, sSuname As String, sChart As String, sTemp As String, sTemp1 As String, sTemp2 As String, sDTemp As String
+        Dim sHptel As String, sSuname As String, sChart As String, sTelPrefix As String, sTelMiddle As String, sTelLast As String, sYeyakDateTime As String
         Dim sYmd As String, sTime As String, sGubun As String, sResMsg As String, sJumin As String
         If dt.Rows.Count > 0 Then
             For Each dr As DataRow In dt.Rows
@@ -57,26 +57,26 @@ GetFirst:
                     IsNumeric(sHptel) = False Then
                     Continue For
                 ElseIf Len(sHptel) = 10 Then
-                    sTemp = Microsoft.VisualBasic.Left(sHptel, 3)
-                    sTemp1 = Mid(sHptel, 4, 3)
-                    sTemp2 = Mid(sHptel, 7, 4)
-                    sHptel = sTemp & "-" & CInt(sTemp1) & "-" & sTemp2
+                    sTelPrefix = Microsoft.VisualBasic.Left(sHptel, 3)
+                    sTelMiddle = Mid(sHptel, 4, 3)
+                    sTelLast = Mid(sHptel, 7, 4)
+                    sHptel = sTelPrefix & "-" & CInt(sTelMiddle) & "-" & sTelLast
                 Else
-                    sTemp = Microsoft.VisualBasic.Left(sHptel, 3)
-                    sTemp1 = Mid(sHptel, 4, 4)
-                    sTemp2 = Mid(sHptel, 8, 4)
-                    sHptel = sTemp & "-" & CInt(sTemp1) & "-" & sTemp2
+                    sTelPrefix = Microsoft.VisualBasic.Left(sHptel, 3)
+                    sTelMiddle = Mid(sHptel, 4, 4)
+                    sTelLast = Mid(sHptel, 8, 4)
+                    sHptel = sTelPrefix & "-" & CInt(sTelMiddle) & "-" & sTelLast
                 End If
 
                 ' An 8-digit yyyyMMdd value becomes "yyyy년 MM월 dd일". The first four time digits
                 ' become "HH시 mm분", and any seconds are dropped.
-                sDTemp = Format(Val(sYmd), "0000년 00월 00일") & " " & Format(Val(Microsoft.VisualBasic.Left(sTime, 4)), "00시 00분")
+                sYeyakDateTime = Format(Val(sYmd), "0000년 00월 00일") & " " & Format(Val(Microsoft.VisualBasic.Left(sTime, 4)), "00시 00분")
                 sResMsg = YeyakSayuGubunSeek(sGubun)
                 ' Only these mobile prefixes are queued. Any other number is skipped without a
                 ' message.
                 Select Case Microsoft.VisualBasic.Left(sHptel, 3)
                     Case "010", "011", "016", "017", "018", "019"
-                        Call SMSAdd(saR, sChart, sSuname, sHptel, Ymd, sDTemp, sResMsg)
+                        Call SMSAdd(saR, sChart, sSuname, sHptel, Ymd, sYeyakDateTime, sResMsg)
                     Case Else
                 End Select
             Next
@@ -102,7 +102,7 @@ GetFirst:
         If dt.Rows.Count = 0 Then
             dt = Nothing : Exit Sub
         End If
-        Dim sHptel As String, sSuname As String, sChart As String, sTemp As String, sTemp1 As String, sTemp2 As String
+        Dim sHptel As String, sSuname As String, sChart As String, sTelPrefix As String, sTelMiddle As String, sTelLast As String
         Dim sJumin As String
         For Each dr As DataRow In dt.Rows
             sChart = Trim(dr.Item("wj_chart") & "")
@@ -119,15 +119,15 @@ GetFirst:
                 IsNumeric(sHptel) = False Then
                 Continue For
             ElseIf Len(sHptel) = 10 Then
-                sTemp = Microsoft.VisualBasic.Left(sHptel, 3)
-                sTemp1 = Mid(sHptel, 4, 3)
-                sTemp2 = Mid(sHptel, 7, 4)
-                sHptel = sTemp & "-" & CInt(sTemp1) & "-" & sTemp2
+                sTelPrefix = Microsoft.VisualBasic.Left(sHptel, 3)
+                sTelMiddle = Mid(sHptel, 4, 3)
+                sTelLast = Mid(sHptel, 7, 4)
+                sHptel = sTelPrefix & "-" & CInt(sTelMiddle) & "-" & sTelLast
             Else
-                sTemp = Microsoft.VisualBasic.Left(sHptel, 3)
-                sTemp1 = Mid(sHptel, 4, 4)
-                sTemp2 = Mid(sHptel, 8, 4)
-                sHptel = sTemp & "-" & CInt(sTemp1) & "-" & sTemp2
+                sTelPrefix = Microsoft.VisualBasic.Left(sHptel, 3)
+                sTelMiddle = Mid(sHptel, 4, 4)
+                sTelLast = Mid(sHptel, 8, 4)
+                sHptel = sTelPrefix & "-" & CInt(sTelMiddle) & "-" & sTelLast
             End If
 
             Select Case Microsoft.VisualBasic.Left(sHptel, 3)
@@ -221,16 +221,16 @@ GetFirst:
         ' from 1 in order.
         Dim imax As Double = FindMaxnum()
         Dim l As Integer
-        Dim tRegYmd As String, tClickNum As String, sSql As String
+        Dim tRegYmd As String, tMsgText As String, sSql As String
         For l = 1 To UBound(tMsg)
-            tClickNum = GetStr(tMsg(l), 0)
+            tMsgText = GetStr(tMsg(l), 0)
             tRegYmd = Format(Now, "yyyyMMddHHmmss")
             ' sms_sendymd and sms_regymd both take the current time. sms_etc1 '1' and sms_etc2 =
             ' Ymd are the columns smsListExist matches on.
             sSql = " INSERT INTO brsmslist ( sms_auto, sms_saup, sms_num, sms_jogun, sms_jogun1, sms_sendymd, sms_reserve, sms_chart, sms_name, "
             sSql += vbCrLf & " sms_hptel, sms_dup, sms_msg, sms_regymd, sms_sender, sms_sendtel , sms_click, sms_Center, sms_etc1, sms_etc2 ) "
             sSql += vbCrLf & " VALUES ( NULL, '" & MySqlHelper.EscapeString(saR.Saup & "") & "', " & imax & ", '" & GetStr(saR.Jogun, 0) & "', '" & GetStr(saR.Jogun1, 0) & "', '" & tRegYmd & "', '1', "
-            sSql += vbCrLf & " '" & MySqlHelper.EscapeString(Chart & "") & "', '" & GetStr(Suname, 0) & "', '" & GetStr(HpPhone, 0) & "', " & l & ", '" & MySqlHelper.EscapeString(tClickNum) & "', '" & tRegYmd & "', '" & GetStr(saR.sender, 0) & "', "
+            sSql += vbCrLf & " '" & MySqlHelper.EscapeString(Chart & "") & "', '" & GetStr(Suname, 0) & "', '" & GetStr(HpPhone, 0) & "', " & l & ", '" & MySqlHelper.EscapeString(tMsgText) & "', '" & tRegYmd & "', '" & GetStr(saR.sender, 0) & "', "
             sSql += vbCrLf & " '" & GetStr(saR.sendTel, 0) & "', 'N', 'N', '" & "1" & "', '" & MySqlHelper.EscapeString(Ymd & "") & "' ) "
             Call My_EXECUTE(myCon, sSql)
         Next
@@ -255,8 +255,7 @@ GetFirst:
     End Function
 
     Private Sub MsgSlice(ByRef tMsg() As String, ByVal aMessage As String, ByVal Suname As String, ByVal sender As String, Optional Ment1 As String = "", Optional Ment2 As String = "")
-        Dim i As Integer, j As Integer, tF As String, tL As String, tN As Integer, tMsgBody As String, tMsgLen As Integer
-        Dim tStr As String
+        Dim i As Integer, tF As String, tL As String, tMsgBody As String, tMsgLen As Integer
         ' Placeholders are replaced before measuring, so the split works on the final text.
         tMsgBody = Replace(aMessage, "[NAME]", Suname)
 
@@ -268,7 +267,6 @@ GetFirst:
         tMsgLen = HLen(tMsgBody)
         tF = ""
         tL = ""
-        tStr = ""
         Dim r As Integer
         Dim cou As Integer = 0
 
@@ -367,8 +365,7 @@ GetFirst:
             End If
         Next
         ' Reloaded after SetupSave so WKSREC holds the values just written.
-        Dim oB As Object = DllReflection("pelnodexSetupRead.dll", "clsSetupread")
-        WKSREC = oB.saupsetupRead(myCon, BasePath, False, "")
+        WKSREC = DllReflection("pelnodexSetupRead.dll", "clsSetupread").saupsetupRead(myCon, BasePath, False, "")
         ' Uses the same port saved as setup 068 above.
         COMIniSave(comIP, "10001")
         Call HIRABrokerStatusSend(Yoyangkiho, Saup)
@@ -432,7 +429,7 @@ GetFirst:
             ' executable is missing.
             If myProcess.Length > 0 Then
                 Return
-            ElseIf My.Computer.FileSystem.FileExists(String.Format("{0}", strPrgmName)) Then
+            ElseIf My.Computer.FileSystem.FileExists(strPrgmName) Then
                 ' With UseShellExecute on, the bare file name is resolved against
                 ' WorkingDirectory.
                 OrderProc.StartInfo.FileName = IO.Path.GetFileName(strPrgmName)

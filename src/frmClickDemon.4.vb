@@ -7,7 +7,7 @@ Partial Public Class frmClickDemon
     Inherits Form
     Implements Controllers.IClickDemon
 
-    Public Const ftpInstallPath As String = "http://www.installer-host.example/EMR/InstallProgram"
+    Public Const httpInstallPath As String = "http://www.installer-host.example/EMR/InstallProgram"
 
     Private Sub PDSModuleInstallCheck()
 
@@ -57,7 +57,7 @@ Partial Public Class frmClickDemon
                             PDSNimsProxyInstall(serverFile)
                         Else
 
-                            NimsProxyInstallFtpDown(serverFile)
+                            NimsProxyInstallHttpDown(serverFile)
 
                         End If
                     End If
@@ -68,7 +68,7 @@ Partial Public Class frmClickDemon
 
     End Sub
 
-    Private Sub NimsProxyInstallFtpDown(exeFile As String)
+    Private Sub NimsProxyInstallHttpDown(exeFile As String)
         ' 설치 파일 다운로드
         Dim installFileName As String
         If Environment.Is64BitOperatingSystem Then
@@ -77,7 +77,7 @@ Partial Public Class frmClickDemon
             installFileName = "마약류투약조회설치(eClick)_32bit.exe"
         End If
 
-        Dim fileUrl As String = $"{ftpInstallPath}/마약류투약조회/{installFileName}"
+        Dim fileUrl As String = $"{httpInstallPath}/마약류투약조회/{installFileName}"
         Dim folderPath As String = Application.StartupPath & "\InstallProgram\"
         If Not Directory.Exists(folderPath) Then
             Directory.CreateDirectory(folderPath)
@@ -173,8 +173,7 @@ Partial Public Class frmClickDemon
         Dim Test As String
         Dim Use_Check As String
 
-        Dim newTime As DateTime = DateTime.Now
-        RunDate = newTime.ToString("yyyyMMddHHmmss")
+        RunDate = DateTime.Now.ToString("yyyyMMddHHmmss")
 
 
         Dim myConnect As MySql.Data.MySqlClient.MySqlConnection = Nothing

@@ -258,7 +258,7 @@ Retry1:
         Dim vData As DataTable
         Dim iSql As String
         Dim uData As DataTable
-        Dim exist As Boolean
+        Dim missing As Boolean
 
         vSql = " SELECT DISTINCT vl_version FROM versionlist " _
              & " WHERE vl_version > '" & MySqlHelper.EscapeString(Version & "") & "' " _
@@ -272,18 +272,18 @@ Retry1:
             uData = My_SELECT(sCon, vSql, "cpm")
 
             For Each ddR As DataRow In vData.Rows
-                exist = True
+                missing = True
                 If uData.Rows.Count > 0 Then
                     For Each dr As DataRow In uData.Rows
                         If ddR.Item("vl_version") = dr.Item("p_version") Then
-                            exist = False
+                            missing = False
                             Exit For
                         End If
                     Next
                 End If
                 ' A version is inserted only when proupdate has no row for it with this
                 ' p_yoyangkiho.
-                If exist = True Then
+                If missing = True Then
                     iSql = " REPLACE INTO proupdate (p_yoyangkiho, p_sangho, p_version) "
                     iSql = iSql & "VALUES ('" & MySqlHelper.EscapeString(WKSREC(1).Yoyangno & "") & "', '" & MySqlHelper.EscapeString(WKSREC(1).SangHo & "") & "', '"
                     iSql = iSql & MySqlHelper.EscapeString(ddR.Item("vl_version") & "") & "' ) "
@@ -303,7 +303,7 @@ Retry1:
         Dim sPath As String
         Dim tPath As String
         Dim tFile As String
-        Dim fNm As String
+        Dim uSql As String
         Dim i As Integer
 
         sPath = Application.StartupPath & "\" & "update"
@@ -327,11 +327,11 @@ Retry1:
 
                 ' The version is recorded right after its conversion, so setup 00/098 holds the
                 ' last version converted without error.
-                fNm = ""
-                fNm = " UPDATE setup SET su_value = '" & MySqlHelper.EscapeString(cList(i) & "") & "' "
-                fNm = fNm & " WHERE  su_kwamok = '00' " _
+                uSql = ""
+                uSql = " UPDATE setup SET su_value = '" & MySqlHelper.EscapeString(cList(i) & "") & "' "
+                uSql = uSql & " WHERE  su_kwamok = '00' " _
                           & " AND su_no = '098'"
-                My_EXECUTE(myCon, fNm, "")
+                My_EXECUTE(myCon, uSql, "")
 
             End If
         Next
@@ -441,7 +441,7 @@ Retry1:
         Dim wFileEtc As String
         Dim wExe As String
         Dim wNotice As String
-        Dim wDear As String
+        Dim wIndex As String
         Dim wLocal As String
         Dim wEtc2 As String
         Dim wEtc3 As String
@@ -501,7 +501,7 @@ Retry1:
                         wGubun = Trim(ddR.Item("nt_gubun") & "")
                         wExe = Trim(ddR.Item("nt_exe") & "")
                         wNotice = Trim(ddR.Item("nt_notice") & "")
-                        wDear = Trim(ddR.Item("nt_index") & "")
+                        wIndex = Trim(ddR.Item("nt_index") & "")
                         wFileName = Trim(ddR.Item("nt_filename") & "")
                         wFileEtc = Trim(ddR.Item("nt_fileetc") & "")
                         wLocal = Trim(ddR.Item("nt_local") & "")
@@ -521,7 +521,7 @@ Retry1:
                         cSql = cSql & vbNewLine & " VALUES ( "
                         cSql = cSql & vbNewLine & " '" & MySqlHelper.EscapeString(wYmd) & "', '" & MySqlHelper.EscapeString(wTime) & "', '" & SqlStr(wTitle, 0) & "', '" & SqlStr(wNeyong, 0) & "',  "
                         cSql = cSql & vbNewLine & " '" & MySqlHelper.EscapeString(wGubun) & "', '" & MySqlHelper.EscapeString(wExe) & "', '" & SqlStr(wNotice, 0) & "', "
-                        cSql = cSql & vbNewLine & " '" & MySqlHelper.EscapeString(wDear) & "', '" & SqlStr(wFileName, 0) & "', '" & MySqlHelper.EscapeString(wFileEtc) & "', "
+                        cSql = cSql & vbNewLine & " '" & MySqlHelper.EscapeString(wIndex) & "', '" & SqlStr(wFileName, 0) & "', '" & MySqlHelper.EscapeString(wFileEtc) & "', "
                         cSql = cSql & vbNewLine & " '" & MySqlHelper.EscapeString(wLocal) & "', '" & MySqlHelper.EscapeString(wEtc2) & "', '" & MySqlHelper.EscapeString(wEtc3) & "' ) "
 
                         My_EXECUTE(myCon, cSql, "")
