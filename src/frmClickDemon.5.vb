@@ -209,15 +209,14 @@ VALUES (
     Private Function GetLastFrameWorkVersion(framework As String) As String
         Dim ListVersion() As String
         ListVersion = Split(framework, ",")
-        Dim Version As String = [get](ListVersion, ListVersion.Length - 1)?.Trim()
-        Return Version
+        Return [get](ListVersion, ListVersion.Length - 1)?.Trim()
     End Function
 
     Private Sub clientComputerUpdate()
         Dim strSQL As String
         Dim MyCC As MySqlConnection = Nothing
         Dim DtR As DataTable
-        Dim strKiho As String
+        Dim strComputerIp As String
         Dim strFirstYoyangkiho As String = doctorFirstSaupSeek(Format(Today, "yyyyMMdd"))
         Dim strCurYoyangkiho As String = Trim(WKSREC(strFirstYoyangkiho).Yoyangno)
         Dim strComputerName As String
@@ -225,7 +224,7 @@ VALUES (
         Dim strUName As String
         Dim strLastDateVal As String
         Dim strToday As String
-        Dim strComputerip As String
+        Dim strMacAddress As String
         Dim strWinVersion As String
         Dim strFrameWork As String
         Dim strBuildVersion As String
@@ -256,9 +255,9 @@ VALUES (
                     strComputerName = Trim(DR("computer_name") & "")
                     strUName = Trim(DR("computer_uname") & "")
                     strLastDate = Trim(DR("computer_etc1") & "")
-                    strKiho = Trim(DR("computer_ip") & "")
+                    strComputerIp = Trim(DR("computer_ip") & "")
 
-                    strComputerip = Trim(DR("computer_etc2") & "")
+                    strMacAddress = Trim(DR("computer_etc2") & "")
                     strWinVersion = Trim(DR("computer_winversion") & "")
                     strFrameWork = Trim(DR("computer_framework") & "")
                     strFrameWork = GetLastFrameWorkVersion(strFrameWork)
@@ -281,7 +280,7 @@ VALUES (
                     strSQL = strSQL & vbCrLf & " ( ccl_gubun, ccl_yoyangkiho, ccl_computername, ccl_lastdate, ccl_uname, ccl_computerip, ccl_macaddress, ccl_winversion, ccl_framework, ccl_etc1, ccl_etc2, ccl_etc3, "
                     strSQL = strSQL & vbCrLf & " ccl_buildversion, ccl_versionname ) "
                     strSQL = strSQL & vbCrLf & " VALUES ( "
-                    strSQL = strSQL & vbCrLf & " '001', '" & SqlText(strCurYoyangkiho) & "', '" & SqlText(strComputerName) & "', '" & SqlText(strLastDate) & "', '" & SqlText(strUName) & "', '" & SqlText(strKiho) & "', '" & SqlText(strComputerip) & "', '" & SqlText(strWinVersion) & "', '" & SqlText(strFrameWork) & "', "
+                    strSQL = strSQL & vbCrLf & " '001', '" & SqlText(strCurYoyangkiho) & "', '" & SqlText(strComputerName) & "', '" & SqlText(strLastDate) & "', '" & SqlText(strUName) & "', '" & SqlText(strComputerIp) & "', '" & SqlText(strMacAddress) & "', '" & SqlText(strWinVersion) & "', '" & SqlText(strFrameWork) & "', "
                     strSQL = strSQL & vbCrLf & " '', '', '', '" & SqlText(strBuildVersion) & "', '" & SqlText(strVersionName) & "' ) "
                     My_EXECUTE(MyCC, strSQL, "cpm")
 

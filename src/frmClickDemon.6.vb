@@ -33,7 +33,6 @@ Partial Public Class frmClickDemon
         Dim strGetuname As String
         Dim strSetversion As String
         Dim dtClientList As DataTable
-        Dim strSaupCode As String
         Dim i_세부사업_번호 As String
         Dim strYoyangNo As String
 
@@ -41,11 +40,10 @@ Partial Public Class frmClickDemon
 
         i_세부사업_번호 = doctorFirstSaupSeek(Format(Today, "yyyyMMdd"))
         strYoyangNo = Trim(WKSREC(i_세부사업_번호).Yoyangno)
-        strSaupCode = Trim(strYoyangNo)
 
         ' The listed codes skip the sync entirely. Any other code falls through Case Else and
         ' continues.
-        Select Case Trim(strSaupCode)
+        Select Case Trim(strYoyangNo)
             Case "10000001"
                 Exit Sub
             Case "10000002"

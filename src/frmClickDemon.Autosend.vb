@@ -17,7 +17,7 @@ Partial Public Class frmClickDemon
         Dim SmsSQl As String = ""
         Dim Query As String
         Dim Reserve As String = ""
-        Dim Etc1 As String
+        Dim centerId As String
         Dim BuffS() As String
         Dim Ymdhns As String
         Ymdhns = Trim(dR!sms_sendymd & "")
@@ -36,7 +36,7 @@ Partial Public Class frmClickDemon
             ' id column. Fewer fields returns False.
             BuffS = Strings.Split(WSREC.Setup219, ",")
             If UBound(BuffS) < 2 Then Return False
-            Etc1 = BuffS(2)
+            centerId = BuffS(2)
             ' A bare 8-digit yyyyMMdd gets noon appended, giving the 14-digit yyyyMMddHHmmss that
             ' the "0000-00-00 00:00:00" format below turns into a datetime string. Any other
             ' length is rejected.
@@ -72,7 +72,7 @@ Partial Public Class frmClickDemon
                         cmd.Parameters.AddWithValue("@reqdate", Format(Val(Ymdhns), "0000-00-00 00:00:00"))
                     End If
                     cmd.Parameters.AddWithValue("@msg", RTrim(dR!sms_msg & ""))
-                    cmd.Parameters.AddWithValue("@id", Etc1)
+                    cmd.Parameters.AddWithValue("@id", centerId)
                     cmd.Parameters.AddWithValue("@etc1", Reserve)
                     cmd.Parameters.AddWithValue("@etc2", dR!sms_name & "")
                     cmd.ExecuteNonQuery()
@@ -91,7 +91,7 @@ Partial Public Class frmClickDemon
                 SmsSQl += vbCrLf & "@etc2 );"
                 Using cmd As New SqlCommand(SmsSQl, msCon)
                     cmd.Parameters.AddWithValue("@senddate", Format(Val(Ymdhns), "0000-00-00 00:00:00"))
-                    cmd.Parameters.AddWithValue("@id", Etc1)
+                    cmd.Parameters.AddWithValue("@id", centerId)
                     cmd.Parameters.AddWithValue("@phone", Replace(dR!sms_hptel & "", "-", ""))
                     cmd.Parameters.AddWithValue("@callback", Replace(dR!sms_sendtel & "", "-", ""))
                     cmd.Parameters.AddWithValue("@msg", RTrim(dR!sms_msg & ""))
@@ -141,7 +141,7 @@ Partial Public Class frmClickDemon
             saR.Etc5 = GetStr(Trim(dR!sas_etc5 & ""), 0)
             saR.Hanbang = Trim(WKSREC(saR.Saup).kSetup11)
 
-            Dim startTime As String = Format(Now, "HHmm")
+            Dim nowTime As String = Format(Now, "HHmm")
             ' This is a window of two minutes either side of sendTime. For example, "0930" & "01"
             ' becomes 93001, formatted as "09:30:01", which gives "0928" to "0932". The
             ' fixed-width HHmm strings compare correctly as text; a window across midnight, such
@@ -163,8 +163,8 @@ Partial Public Class frmClickDemon
                 End If
             End If
 
-            If (Trim(startTime) >= Trim(sendStart) And Trim(startTime) <= Trim(sendEnd)) Or
-               (Trim(sendStart) > Trim(sendEnd) And (Trim(startTime) >= Trim(sendStart) Or Trim(startTime) <= Trim(sendEnd))) Then
+            If (Trim(nowTime) >= Trim(sendStart) And Trim(nowTime) <= Trim(sendEnd)) Or
+               (Trim(sendStart) > Trim(sendEnd) And (Trim(nowTime) >= Trim(sendStart) Or Trim(nowTime) <= Trim(sendEnd))) Then
 
                 ' Only conditions 01, 02, 06 and 08 select patients. Other codes are read but send
                 ' nothing.
@@ -202,7 +202,7 @@ Partial Public Class frmClickDemon
         Dim Pre As String
         Dim Post As String
         Dim Line As String
-        Dim Dec As String
+        Dim mobilePrefix As String
         Dim secureNumber As String
         For Each dR As DataRow In dT.Rows
             chartNo = Trim(dR.Item("wj_chart") & "")
@@ -231,9 +231,9 @@ Partial Public Class frmClickDemon
             ' CInt drops leading zeros from the middle group. For example, "01001234567" becomes
             ' "010-123-4567", while "01012345678" stays "010-1234-5678".
             pHone = Pre & "-" & CInt(Post) & "-" & Line
-            Dec = Strings.Left(pHone, 3)
+            mobilePrefix = Strings.Left(pHone, 3)
             ' Only the mobile prefixes 010, 011 and 016 to 019 are kept.
-            If Dec <> "010" And Dec <> "011" And Dec <> "016" And Dec <> "017" And Dec <> "018" And Dec <> "019" Then Continue For
+            If mobilePrefix <> "010" And mobilePrefix <> "011" And mobilePrefix <> "016" And mobilePrefix <> "017" And mobilePrefix <> "018" And mobilePrefix <> "019" Then Continue For
             ' A new registration is queued only if JinryoSeek also accepts the chart for this
             ' date.
             If JinryoSeek(saR, chartNo, Ymd) = False Then Continue For
@@ -251,7 +251,7 @@ Partial Public Class frmClickDemon
         Dim Pre As String
         Dim Post As String
         Dim Line As String
-        Dim Dec As String
+        Dim mobilePrefix As String
         Dim secureNumber As String
         ' The visit table is a per-month name built from the directory, Saup, ".jr" and the yyyyMM
         ' of Ymd. Hanbang "Y" reads it from MisDir instead of JinryoDir.
@@ -295,8 +295,8 @@ Partial Public Class frmClickDemon
                 Line = Mid(pHone, 8, 4)
             End If
             pHone = Pre & "-" & CInt(Post) & "-" & Line
-            Dec = Strings.Left(pHone, 3)
-            If Dec <> "010" And Dec <> "011" And Dec <> "016" And Dec <> "017" And Dec <> "018" And Dec <> "019" Then Continue For
+            mobilePrefix = Strings.Left(pHone, 3)
+            If mobilePrefix <> "010" And mobilePrefix <> "011" And mobilePrefix <> "016" And mobilePrefix <> "017" And mobilePrefix <> "018" And mobilePrefix <> "019" Then Continue For
             SMSAdd(saR, chartNo, sName, pHone, Ymd, "", "")
         Next
         dT = Nothing

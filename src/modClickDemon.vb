@@ -38,27 +38,27 @@ Module modClickDemon
     ''' MsgNonDisplay is True.
     ''' </summary>
     Public Function dbLoad(ByVal AppPath As String, ByRef dbCon As MySqlConnection, Optional ByRef MsgNonDisplay As Boolean = False) As Boolean
-        Dim inisection As String
+        Dim iniFile As String
         Dim dbID As String, dbIP As String, dbPWD As String, dbDir As String
         Dim hostIP As String, hostPort As String
         Dim ret As System.Text.StringBuilder = New System.Text.StringBuilder(80)
         Dim str As String
-        inisection = AppPath + "SuClient.ini"
+        iniFile = AppPath + "SuClient.ini"
         ' One 80-character buffer is reused for every key, so each value is cut to 79 characters.
         ' A missing key falls back to " ", which Trim turns into blank.
-        GetPrivateProfileString("0002", "01", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "01", " ", ret, 80, iniFile)
         str = Trim(GetStr(ret.ToString, 0))
-        GetPrivateProfileString("0002", "02", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "02", " ", ret, 80, iniFile)
         dbIP = Trim(GetStr(ret.ToString, 0))
-        GetPrivateProfileString("0002", "04", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "04", " ", ret, 80, iniFile)
         dbID = Trim(GetStr(ret.ToString, 0))
-        GetPrivateProfileString("0002", "05", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "05", " ", ret, 80, iniFile)
         dbPWD = Trim(GetStr(ret.ToString, 0))
-        GetPrivateProfileString("0002", "106", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "106", " ", ret, 80, iniFile)
         dbDir = Trim(GetStr(ret.ToString, 0))
-        GetPrivateProfileString("0002", "107", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "107", " ", ret, 80, iniFile)
         hostIP = Trim(GetStr(ret.ToString, 0))
-        GetPrivateProfileString("0002", "108", " ", ret, 80, inisection)
+        GetPrivateProfileString("0002", "108", " ", ret, 80, iniFile)
         hostPort = Trim(GetStr(ret.ToString, 0))
 
         If Trim(dbID) = "" Then
@@ -170,11 +170,10 @@ Module modClickDemon
         ' port 8080, "kakako", 20101 and 5000. A missing sport gives 20101 and a missing price
         ' gives 10000. The first part goes through CInt and fails on non-numeric text. The others
         ' go through Val, so bad text gives 0.
-        Dim CIport As Integer = If(arrCIport.Length > 2 AndAlso arrCIport(2) IsNot Nothing, CInt(Val(arrCIport(2))), 20101)
-        Dim defaultPrice As Double = If(arrCIport.Length > 3 AndAlso arrCIport(3) IsNot Nothing, Val(arrCIport(3)), 10000)
-        reqSmsDefault = defaultPrice
+        Dim gwSport As Integer = If(arrCIport.Length > 2 AndAlso arrCIport(2) IsNot Nothing, CInt(Val(arrCIport(2))), 20101)
+        reqSmsDefault = If(arrCIport.Length > 3 AndAlso arrCIport(3) IsNot Nothing, Val(arrCIport(3)), 10000)
 
-        If CIport > 0 Then RtGwSport = CStr(CIport)
+        If gwSport > 0 Then RtGwSport = gwSport
 
         Dim directSend As Boolean = False
         ' A one-character CIsms is the code itself. A longer CIsms uses its first "/" part. Codes
@@ -199,7 +198,7 @@ Module modClickDemon
 		' The wait setting is "minutes/count/hours/middlePayment". For example, "10/3/24/1" gives
 		' 10 minutes, a count of 3, 24 hours and middle payment on. Five or more parts leave count
 		' and hours at 0 and middle payment off.
-		Dim RtWriteCnt As Integer = If(arrCIwaitTime(0) <> "", CInt(arrCIwaitTime(0)), 0)
+		Dim RtWaitMinutes As Integer = If(arrCIwaitTime(0) <> "", CInt(arrCIwaitTime(0)), 0)
         Dim writeWaitingCount As Integer
         Dim reservationHours As Integer
         Dim useMiddlePayment As Boolean
@@ -221,7 +220,7 @@ Module modClickDemon
 
         Dim deptCodes = GetActiveDoctorCodes()
 
-        Dim vMedihome As New MedihomeSettingInfo With {
+        Return New MedihomeSettingInfo With {
 			.use = RtUse,
             .smsType = RtsmsType,
             .gatewayIp = RtGwIp,
@@ -232,15 +231,13 @@ Module modClickDemon
             .gatewaySport = RtGwSport,
             .introduction = RtGwIntro,
             .waitingCount = writeWaitingCount,
-            .waitingMinutes = RtWriteCnt,
+            .waitingMinutes = RtWaitMinutes,
             .reservationHours = reservationHours,
             .useDirectSendButton = directSend,
             .useMiddlePayment = useMiddlePayment,
             .reservationDeptCode = deptCodes,
             .requestSmsDefaultPrice = reqSmsDefault
         }
-
-        Return vMedihome
     End Function
 
     ''' <summary>

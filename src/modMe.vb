@@ -244,9 +244,9 @@ Module modMe
     '=-------------------------------------------------
     Public Sub KichoTableCreate()
 
-        Dim tmpS As String
+        Dim yearMonth As String
 
-        tmpS = Format(Today, "yyyyMM")
+        yearMonth = Format(Today, "yyyyMM")
 
         ' Each table is created when missing, so this can run at every start.
         Call TableExist(myCon, "", WSREC.DBDir, "computer", True)
@@ -258,7 +258,7 @@ Module modMe
         Call TableExist(myCon, "", WSREC.DBDir, "reportqueue", True)
         Call TableExist(myCon, "", WSREC.DBDir, "ak", True)
         ' One table per month, named ch plus the current yyyyMM.
-        Call TableExist(myCon, "", WSREC.DBDir, "ch" & tmpS, True)
+        Call TableExist(myCon, "", WSREC.DBDir, "ch" & yearMonth, True)
         Call TableExist(myCon, "", WSREC.DBDir, "ttsorder", True)
         Call TableExist(myCon, "", WSREC.DBDir, "verlist", True)
         Call TableExist(myCon, "", WSREC.DBDir, "uplist", True)
@@ -503,26 +503,26 @@ Module modMe
             stationSeek = ""
             Exit Function
         End If
-        Dim tempS As String
-        tempS = ""
+        Dim wardList As String
+        wardList = ""
         If Trim(ostationSql) <> "" Then
-            tempS = ostationSql
+            wardList = ostationSql
         End If
 
         ' Builds a quoted, comma-separated list for an IN clause. For example, wards A and B give
         ' 'A', 'B', which is appended to any list passed in ostationSql. With no rows, ostationSql
         ' is returned unchanged.
         For Each tRow As DataRow In tDt.Rows
-            If Trim(tempS) = "" Then
-                tempS = "'" & Trim(tRow("bsb_ward") & "") & "'"
+            If Trim(wardList) = "" Then
+                wardList = "'" & Trim(tRow("bsb_ward") & "") & "'"
             Else
-                tempS = tempS & ", '" & Trim(tRow("bsb_ward") & "") & "'"
+                wardList = wardList & ", '" & Trim(tRow("bsb_ward") & "") & "'"
             End If
         Next
 
         tDt = Nothing
 
-        stationSeek = tempS
+        stationSeek = wardList
 
     End Function
 
@@ -597,24 +597,24 @@ Module modMe
     '=------------------------------------------------------------------
     Public Sub updateLogAdd(ByVal rText As Object, ByVal updateLogFile As String, ByVal logIndex As Integer, ByVal nMessage As String)
 
-        Dim m1, mlog As String
+        Dim logLine, mlog As String
 
-        m1 = ""
+        logLine = ""
         On Error Resume Next
         ' A logIndex other than 0 or 1 appends an empty line. Errors from the control or the file
         ' are ignored.
         Select Case logIndex
             Case 0
                 '' Sending
-                m1 = "Sending   : " & "[" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "] = > " & nMessage
+                logLine = "Sending   : " & "[" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "] = > " & nMessage
             Case 1
                 '' Recieving
-                m1 = "Recieving : " & "[" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "] = > " & nMessage
+                logLine = "Recieving : " & "[" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "] = > " & nMessage
         End Select
 
         ' rText is late-bound and must offer Text and SaveFile. The whole text is written out on
         ' every call, with type 1, which is plain text for a RichTextBox.
-        rText.Text = Trim(rText.Text) & vbNewLine & m1
+        rText.Text = Trim(rText.Text) & vbNewLine & logLine
         Call rText.SaveFile(updateLogFile, 1)
         On Error GoTo 0
 
@@ -722,12 +722,9 @@ Module modMe
     '=------------------------------------
     Public Function updatePacketToString(upR As updatePacketRecord) As String
 
-        Dim tStr As String
         ' The field order must match updatePacketToType's indexes 0 to 7. For example, type "T",
         ' message "hello", computer "PC1" and no IP or port give Chr(2)|T|5|hello|PC1|||Chr(3).
-        tStr = upR.STX & "|" & upR.Type & "|" & upR.Length & "|" & upR.Message & "|" & upR.sendComputer & "|" & upR.sendIP & "|" & upR.sendPort & "|" & upR.ETX
-
-        updatePacketToString = tStr
+        updatePacketToString = upR.STX & "|" & upR.Type & "|" & upR.Length & "|" & upR.Message & "|" & upR.sendComputer & "|" & upR.sendIP & "|" & upR.sendPort & "|" & upR.ETX
 
     End Function
     '=------------------------------------
