@@ -148,8 +148,8 @@ Public Class AddOrderLogic
 
                 ' All rows are marked before any dialog closes, because each close removes its
                 ' auto from AlertAutos and would change the list during this loop.
-                For Each autos In parent.AlertAutos
-                    AddOrderCheck(autos)
+                For Each adAuto In parent.AlertAutos
+                    AddOrderCheck(adAuto)
                 Next
 
                 AllAlertDialogClose()

@@ -30,14 +30,12 @@ Public Class AlertCustom
     Private Sub KillProgram()
         Dim myList() As Process = Process.GetProcessesByName("cspmain")
         For i As Integer = 0 To myList.Length - 1
-            Dim myProcess As Process = myList(i)
-            myProcess.Kill()
+            myList(i).Kill()
         Next
 
         Dim myLists() As Process = Process.GetProcessesByName("cspsetup")
         For i As Integer = 0 To myLists.Length - 1
-            Dim myProcess As Process = myLists(i)
-            myProcess.Kill()
+            myLists(i).Kill()
         Next
     End Sub
 End Class

@@ -33,23 +33,23 @@ Public Class BackUpLogic
             If Format(Now, "HH") = Left(backupTime1, 2) AndAlso Format(Now, "yyyyMMddHH") <> Left(backupTime1Done, 10) Then
 
                 modCommon.ErrLog2("백업1 start", False)
-                Dim f As New Process
-                f.StartInfo.FileName = Application.StartupPath & "\cspBackup.exe"
-                f.StartInfo.Arguments = "1 1"
+                Dim backupProcess As New Process
+                backupProcess.StartInfo.FileName = Application.StartupPath & "\cspBackup.exe"
+                backupProcess.StartInfo.Arguments = "1 1"
                 ' The stamp is written before Start. If the start fails, that hour still counts as
                 ' done.
                 IniFile_Write(Application.StartupPath & "\suclient.ini", "백업설정", "backup1", Format(Now, "yyyyMMddHHmmss"))
-                f.Start()
+                backupProcess.Start()
                 modCommon.ErrLog2("백업1 end", False)
 
             ElseIf Format(Now, "HH") = Left(backupTime2, 2) AndAlso Format(Now, "yyyyMMddHH") <> Left(backupTime2Done, 10) Then
 
                 modCommon.ErrLog2("백업2 start", False)
-                Dim f As New Process
-                f.StartInfo.FileName = Application.StartupPath & "\cspBackup.exe"
-                f.StartInfo.Arguments = "1 2"
+                Dim backupProcess As New Process
+                backupProcess.StartInfo.FileName = Application.StartupPath & "\cspBackup.exe"
+                backupProcess.StartInfo.Arguments = "1 2"
                 IniFile_Write(Application.StartupPath & "\suclient.ini", "백업설정", "backup2", Format(Now, "yyyyMMddHHmmss"))
-                f.Start()
+                backupProcess.Start()
                 modCommon.ErrLog2("백업2 end", False)
 
             End If

@@ -44,10 +44,10 @@ Public Class ComputerMessageLogic
             Return
         End If
 
-        Dim aldia As String = MeRepository.MeMessageExistsStr()
+        Dim senderText As String = MeRepository.MeMessageExistsStr()
         ' An empty string means no unread message was found.
-        If aldia <> "" Then
-            AlertDialogShow(aldia & COMNAME & " 컴퓨터로 메세지가 도착하였습니다.")
+        If senderText <> "" Then
+            AlertDialogShow(senderText & COMNAME & " 컴퓨터로 메세지가 도착하였습니다.")
 
         End If
 

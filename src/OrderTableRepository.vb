@@ -16,9 +16,7 @@ WHERE Status = 'AP' "
             Dim models As New List(Of OrderTableModel)
 
             While reader.Read
-                Dim model As New OrderTableModel(reader)
-
-                models.Add(model)
+                models.Add(New OrderTableModel(reader))
             End While
 
             Return models

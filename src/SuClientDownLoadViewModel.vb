@@ -125,7 +125,7 @@ ORDER BY asa_startymd DESC "
             Dim svCurYmd As String = Replace(Trim(dr!CDate & ""), "-", "")
             Dim svJungji As String = Trim(dr!cs_jungji & "")
 
-            Dim B1 As Boolean = (Trim(dr!cs_etc15 & "") = "1") '콜센터에서 전산실 전화 요망 체크
+            Dim callRequested As Boolean = (Trim(dr!cs_etc15 & "") = "1") '콜센터에서 전산실 전화 요망 체크
 
             Dim svSDate As String = Trim(dr!asa_startymd & "") '장비 A/S 가입기간
             Dim svEDate As String = Trim(dr!asa_endymd & "")
@@ -150,7 +150,7 @@ ORDER BY asa_startymd DESC "
 
             ' Every check runs and shows its own message, so several can appear. Any failure makes
             ' result False.
-            If B1 Then
+            If callRequested Then
                 MsgBox("프로그램 설치에 실패하였습니다." & vbCrLf & " 담당자와 통화하시길 바랍니다.")
                 result = False
             End If
@@ -211,8 +211,7 @@ AND su_encrypt = '1' "
         End If
         dt.Dispose()
 
-        Dim downIni = downRow?.Item("su_text")
-        Return downIni
+        Return downRow?.Item("su_text")
     End Function
 
     Public Function GetLastVersion() As String
@@ -251,14 +250,12 @@ AND su_encrypt = '1' "
         Dim nextIndex As Integer = findNextSectionIndex(setupIndex)
 
         If (textLines.Count - nextIndex) > 0 Then
-            Dim pass1 As List(Of String) = textLines.Take(setupIndex).ToList()
-            Dim pass2 As New List(Of String)
-            pass2.AddRange(pass1)
+            Dim keptLines As New List(Of String)
+            keptLines.AddRange(textLines.Take(setupIndex).ToList())
             If nextIndex > -1 Then
-                Dim pass3 As List(Of String) = textLines.GetRange(nextIndex, textLines.Count - nextIndex)
-                pass2.AddRange(pass3)
+                keptLines.AddRange(textLines.GetRange(nextIndex, textLines.Count - nextIndex))
             End If
-            iniText = String.Join(vbCrLf, pass2)
+            iniText = String.Join(vbCrLf, keptLines)
         End If
     End Sub
 
@@ -295,8 +292,7 @@ AND su_encrypt = '1' "
             RemoveLinesIniText(downIni)
         End If
 
-        Dim bl = MsgBox(message, MsgBoxStyle.YesNo)
-        If bl = MsgBoxResult.No Then Return False
+        If MsgBox(message, MsgBoxStyle.YesNo) = MsgBoxResult.No Then Return False
 
 
         Try

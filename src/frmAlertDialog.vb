@@ -12,8 +12,7 @@ Public Class frmAlertDialog
       StartPosition = FormStartPosition.CenterScreen
     Else
       Dim scr As Screen = Screen.PrimaryScreen
-      Dim screenLocation As New Point(scr.WorkingArea.Width - Width, scr.WorkingArea.Height - Height)
-      Me.Location = screenLocation
+      Me.Location = New Point(scr.WorkingArea.Width - Width, scr.WorkingArea.Height - Height)
     End If
   End Sub
 

@@ -143,16 +143,16 @@ Public Class ClickDemonController
             ' The due time is the later of NextAutoUpdateDate and the last update plus two days.
             ' For example, a last update on day D at 10:00 with next unset gives D+2 at 10:00, and
             ' a postponement to D+2 at 10:30 wins.
-            Dim myTime As DateTime = SettingManager.NextAutoUpdateDate
-            Dim myCompTime As DateTime = SettingManager.LastAutoUpdateDate.AddDays(2)
+            Dim nextTime As DateTime = SettingManager.NextAutoUpdateDate
+            Dim twoDaysAfterLast As DateTime = SettingManager.LastAutoUpdateDate.AddDays(2)
 
-            Dim todayTime As String = If(DateTime.Compare(myTime, myCompTime) > 0,
-                                  Format(myTime, "yyyyMMddHHmmss"),
-                                  Format(myCompTime, "yyyyMMddHHmmss"))
+            Dim dueTime As String = If(DateTime.Compare(nextTime, twoDaysAfterLast) > 0,
+                                  Format(nextTime, "yyyyMMddHHmmss"),
+                                  Format(twoDaysAfterLast, "yyyyMMddHHmmss"))
 
-            Dim LaTime As String = Format(DateTime.Now, "yyyyMMddHHmmss")
+            Dim nowTime As String = Format(DateTime.Now, "yyyyMMddHHmmss")
 
-            If todayTime > LaTime Then
+            If dueTime > nowTime Then
                 Return False
             End If
 

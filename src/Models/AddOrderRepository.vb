@@ -8,7 +8,7 @@ Public Class AddOrderRepository
     Public Shared Function GetAddOrderList() As List(Of AddOrderModel)
 
         Dim TodayYmd = Format(Today, "yyyyMMdd")
-        Dim ToDayFirst As String = Format(Today.AddMonths(-2), "yyyyMMdd")
+        Dim ToDayBefore2Month As String = Format(Today.AddMonths(-2), "yyyyMMdd")
 
         ' Only rows with ad_chk = 'Y' are listed.
         Dim SearchQuery As String = vbCrLf & "AND ad_chk = 'Y' "
@@ -16,7 +16,7 @@ Public Class AddOrderRepository
         ' Otherwise it is today only, by ad_ymd or by the ad_indate prefix.
         If clsBaseList.Exists("msg", "day") Then
             SearchQuery &= $"{vbCrLf}AND ad_ymd <= '{TodayYmd}'
-AND ad_ymd >= '{ToDayFirst}'"
+AND ad_ymd >= '{ToDayBefore2Month}'"
         Else
             SearchQuery &= $"{vbCrLf}AND (ad_ymd = '{TodayYmd}' OR ad_indate LIKE '{TodayYmd}%' )"
         End If

@@ -34,12 +34,12 @@ AND me_datagubun NOT IN ('A', 'B')"
     End Function
 
     Public Shared Function MeMessageExistsStr() As String
-        Dim topTime As String = Format(DateAdd("m", -3, Now), "yyyyMMdd")
+        Dim ToDayBefore3Month As String = Format(DateAdd("m", -3, Now), "yyyyMMdd")
         Dim searchQuery As String = $" 
 AND me_susin = '{COMNAME}'  
 AND me_gubun = '' 
 AND me_chk = '0'
-AND me_ymd >= '{topTime}' "
+AND me_ymd >= '{ToDayBefore3Month}' "
 
         'day설정 추가
         If clsBaseList.Exists("msg", "day") Then
