@@ -613,9 +613,9 @@ Module modMe
         End Select
 
         ' rText is late-bound and must offer Text and SaveFile. The whole text is written out on
-        ' every call, with type 1, which is plain text for a RichTextBox.
+        ' every call, as plain text.
         rText.Text = Trim(rText.Text) & vbNewLine & logLine
-        Call rText.SaveFile(updateLogFile, 1)
+        Call rText.SaveFile(updateLogFile, RichTextBoxStreamType.PlainText)
         On Error GoTo 0
 
     End Sub
