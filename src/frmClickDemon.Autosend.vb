@@ -8,8 +8,6 @@ Imports System.Net.Http
 Imports System.Security.Cryptography
 
 Partial Public Class frmClickDemon
-    Inherits System.Windows.Forms.Form
-    Implements Controllers.IClickDemon
     ''' <summary>
     ''' SMS 메모리 큐에 INSERT
     ''' </summary>

@@ -4,8 +4,6 @@ Imports System.IO
 Imports MySql.Data.MySqlClient
 
 Partial Public Class frmClickDemon
-    Inherits Form
-    Implements Controllers.IClickDemon
 
     Public Const httpInstallPath As String = "http://www.installer-host.example/EMR/InstallProgram"
 

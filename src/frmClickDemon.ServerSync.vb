@@ -2,8 +2,6 @@ Imports MySql.Data.MySqlClient
 Imports pelnodexModCommon
 
 Partial Public Class frmClickDemon
-    Inherits System.Windows.Forms.Form
-    Implements galvaVo.Controllers.IClickDemon
 
 
     Private Sub grSetupSend()

@@ -2,8 +2,6 @@ Imports MySql.Data.MySqlClient
 Imports pelnodexVarSetup
 Imports pelnodexModCommon.modCommon
 Partial Public Class frmClickDemon
-    Inherits System.Windows.Forms.Form
-    Implements Controllers.IClickDemon
 
 #Region "================================================ Yeyak Seek 먼저 실행 ================================================"
     Private Sub SeekOfYeyak(ByVal saR As SMSAutoRecord, Ymd As String)

@@ -7,8 +7,6 @@ Imports galvaVo.Libs
 
 
 Partial Public Class frmClickDemon
-    Inherits System.Windows.Forms.Form
-    Implements IClickDemon
 
 
     Public Sub ProgramJungjiCheck(Con As Odbc.OdbcConnection)

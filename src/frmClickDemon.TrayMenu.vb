@@ -17,8 +17,6 @@ Imports System.Net.Http
 Imports Newtonsoft.Json
 
 Partial Public Class frmClickDemon
-    Inherits System.Windows.Forms.Form
-    Implements IClickDemon
 
     Private Sub clientVersionUpdate()
         If timePerTimeSeek(Application.StartupPath, "SuClient.ini", "Update Setting", "Client Version Update Time", 1, "h") = False Then
