@@ -163,7 +163,7 @@ Partial Public Class frmClickDemon
         End If
 
         ' The timer is stopped for the whole pass so a slow tick cannot start again on top of
-        ' itself. Every exit path has to turn it back on, as 163 and 277 do.
+        ' itself. Every exit path has to turn it back on.
         tmrDemon.Enabled = False
 
         'DB 연결 여부 확인
