@@ -87,7 +87,7 @@ Namespace pelnodexModCommon
                 If t.StartsWith("`") Then
                     name = t.Substring(1, t.IndexOf("`"c, 1) - 1)
                 Else
-                    name = t.Split({" "c, vbTab(0), vbCr(0), vbLf(0)}, 2)(0)
+                    name = t.Split({" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, 2)(0)
                     If {"PRIMARY", "KEY", "UNIQUE", "INDEX", "CONSTRAINT", "FULLTEXT", "SPATIAL", "FOREIGN", "CHECK", "PERIOD"}.Contains(name.ToUpper()) Then Continue For
                 End If
                 result.Add(New KeyValuePair(Of String, String)(name, t))

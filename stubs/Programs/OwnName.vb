@@ -22,7 +22,7 @@ Friend Module OwnName
         Dim named = Path.Combine(Path.GetTempPath(), "galvaVo-stubs", name)
         Directory.CreateDirectory(Path.GetDirectoryName(named))
         If Not File.Exists(named) AndAlso link(runtime, named) <> 0 AndAlso Not File.Exists(named) Then File.Copy(runtime, named)
-        Dim args = File.ReadAllText("/proc/self/cmdline").TrimEnd(ChrW(0)).Split(ChrW(0)).Skip(1)
+        Dim args = File.ReadAllText("/proc/self/cmdline").TrimEnd(ControlChars.NullChar).Split(ControlChars.NullChar).Skip(1)
         Process.Start(New ProcessStartInfo(named, String.Join(" ", args.Select(Function(a) """" & a.Replace("\", "\\").Replace("""", "\""") & """"))) With {.UseShellExecute = False})
         Return False
     End Function
