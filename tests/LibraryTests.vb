@@ -162,8 +162,7 @@ Public Class LibraryTests
         OpenProgramConnection()
         SetSetup("011", "N", "01")
         Exec("REPLACE INTO setup (su_kwamok, su_no, su_value) VALUES ('01', '011', 'Y'), ('01', 'Yoyangno', '87654321')")
-        Dim oB As Object = DllReflection("pelnodexSetupRead.dll", "clsSetupread")
-        WKSREC = oB.saupsetupRead(myCon, BasePath, False, "")
+        WKSREC = DllReflection("pelnodexSetupRead.dll", "clsSetupread").saupsetupRead(myCon, BasePath, False, "")
         Assert.Equal("Y", WKSREC(1).kSetup11)
         Assert.Equal("87654321", WKSREC(1).Yoyangno)
     End Sub

@@ -140,7 +140,7 @@ Public Class MessageAlertTests
     Public Sub AddedOrderAlertOpensOncePerRowAndOkMarksThisComputerRead()
         Prepare()
         SetDepartment("01")
-        Dim shared1 = AddOrder("01", "홍길동", "Y" & COMNAME & "|YNURSE2")
+        Dim sharedOrder = AddOrder("01", "홍길동", "Y" & COMNAME & "|YNURSE2")
         Dim mine = AddOrder("01", "김철수", "NNURSE2|Y" & COMNAME.ToLower())
         AddOrder("03", "이영희", "Y" & COMNAME)
         Dim service As New ClickDemonService
@@ -157,7 +157,7 @@ Public Class MessageAlertTests
             a.btnOK.PerformClick()
         Next
         Assert.Empty(OpenForms("AlertDialog"))
-        Assert.Equal("Y N" & COMNAME & "|YNURSE2", AddOrderState(shared1))
+        Assert.Equal("Y N" & COMNAME & "|YNURSE2", AddOrderState(sharedOrder))
         Assert.Equal("N NNURSE2|N" & COMNAME.ToLower(), AddOrderState(mine))
         service.ShowAlertAddOrder()
         Assert.Empty(OpenForms("AlertDialog"))

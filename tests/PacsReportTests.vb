@@ -136,8 +136,7 @@ Public Class PacsReportTests
         For Each nursePrt In {"", "127.0.0.1,sa"}
             WSREC.NursePrt = nursePrt
             WSREC.VitalPrt = "pw"
-            Dim run As New PacsReportManagement
-            run.Run()
+            Call New PacsReportManagement().Run()
         Next
         setupRead()
         Assert.Equal("N", Value("SELECT RESSTATUS FROM resresulttab"))

@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' The notice computer's jobs with the vendor's central server, run through frmClickDemon's own private
 ''' duties and the controller's service against the stand-in cpm database that SuClient.ini [Server] points at.
@@ -183,8 +181,7 @@ Public Class SyncTests
         For Each older In {False, True}
             If older Then IO.File.SetLastWriteTime(exe, served.AddDays(-1)) Else IO.File.Delete(exe)
             Dim logAt = StubLogLength()
-            Dim t As New EmergencyTimer()
-            t.Dispose()
+            Call New EmergencyTimer().Dispose()
             Assert.Equal(served, IO.File.GetLastWriteTime(exe))
             Assert.Equal(bytes, IO.File.ReadAllBytes(exe))
             Assert.True(StubLogged("cspEmergency.exe Main()", logAt))
@@ -192,8 +189,7 @@ Public Class SyncTests
 
         ' The local copy is as new as the served one: nothing is fetched or started.
         Dim lastAt = StubLogLength()
-        Dim t2 As New EmergencyTimer()
-        t2.Dispose()
+        Call New EmergencyTimer().Dispose()
         Assert.False(StubLogged("cspEmergency.exe", lastAt, 2))
     End Sub
 

@@ -1,5 +1,3 @@
-Imports System.Runtime.CompilerServices
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

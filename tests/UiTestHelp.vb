@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Helpers of the message and update tests (private members and message boxes: FormDriver): the open windows and the stand-ins' log (stubs.log beside the program).
 ''' </summary>
